@@ -402,8 +402,10 @@ ErrorHandle:
                 L_Select_LangID(6, 1) = 1042 : L_Select_LangID(6, 2) = 1033
         End Select
         ' A saved index beyond the current list falls back to the first entry. Example: 5 was
-        ' saved, but type 1 offers only 2 entries, so entry 1 is used.
+        ' saved, but type 1 offers only 2 entries, so entry 1 is used, and regDataNew, which the
+        ' jobs and the engine read, takes the same entry.
         If nCJ_JCSel > L_Select_Num Then nCJ_JCSel = 1
+        regDataNew.nCJJC_Sel = nCJ_JCSel
         TransMethodBtn.Label = L_Select_Str(nCJ_JCSel)
 
         ' &H80000001 is HKEY_CURRENT_USER. Written last, so the flag is set only when the whole

@@ -3,7 +3,7 @@ Option Explicit On
 Imports System.Windows.Forms
 Imports Excel = Microsoft.Office.Interop.Excel
 
-Module MIVAREX_ExportTMDic
+Partial Module MIVAREX_ExportTMDic
     Dim bFirstSW As Boolean
     Dim lErrMesLine As Long
     Dim strEMWorkBookName As String

@@ -1,0 +1,25 @@
+''' <summary>
+''' The add-in's start: the host (Office and the VSTO runtime) creates it with its factory, hands it
+''' the Excel Application and raises Startup; the ribbon is then created by the runtime.
+''' </summary>
+Public Class ThisAddIn
+    Inherits Microsoft.Office.Tools.AddInBase
+
+    Friend WithEvents Application As Microsoft.Office.Interop.Excel.Application
+
+    Public Sub New(ByVal factory As Microsoft.Office.Tools.Excel.ApplicationFactory, ByVal serviceProvider As System.IServiceProvider)
+        MyBase.New(factory, serviceProvider, "AddIn", "ThisAddIn")
+        Globals.Factory = factory
+    End Sub
+
+    Protected Overrides Sub Initialize()
+        MyBase.Initialize()
+        Me.Application = Me.GetHostItem(Of Microsoft.Office.Interop.Excel.Application)(GetType(Microsoft.Office.Interop.Excel.Application), "Application")
+        Globals.ThisAddIn = Me
+    End Sub
+
+    Private Sub ThisAddIn_Startup(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Startup
+        oExcel = Me.Application
+    End Sub
+
+End Class
