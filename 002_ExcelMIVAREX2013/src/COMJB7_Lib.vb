@@ -404,7 +404,7 @@ L0:
     '==========================================================
     Public Function TransTextBox(ByVal TBObj As Microsoft.Office.Interop.Excel.Worksheet) As Boolean
         On Error GoTo err_return
-        Dim i As Long, j As Long, k As Long, s As Long, flg As Boolean, l_LF As Long, l_Cnt_TF As Long
+        Dim i As Long, j As Long, k As Long, s As Long, flg As Boolean, l_LF As Long, l_Cnt_TF As Long, l_Dst As Long
         Dim ShapeObj As Microsoft.Office.Interop.Excel.Shape
         Dim strSrc As String, strDst As String, strWork As String, strDst2 As String
         Dim strL_Select As String
@@ -472,20 +472,21 @@ L0:
                                 If Len(strDst) > 0 Then
                                     ' The engine result is cut at the first NUL character, if
                                     ' there is one. With no NUL the loop ends at Len + 1, and the
-                                    ' minus one gives the full length.
-                                    For l_LF = 1 To Len(strDst)
-                                        If Asc(Mid$(strDst, l_LF, 1)) = 0 Then Exit For
-                                    Next l_LF
-                                    If l_LF > 0 Then l_LF = l_LF - 1
+                                    ' minus one gives the full length. The result has its own
+                                    ' index, l_Dst, so l_LF still marks where the next line starts.
+                                    For l_Dst = 1 To Len(strDst)
+                                        If Asc(Mid$(strDst, l_Dst, 1)) = 0 Then Exit For
+                                    Next l_Dst
+                                    If l_Dst > 0 Then l_Dst = l_Dst - 1
 
                                     ' A trailing LF is removed and then a trailing CR, so a CRLF
                                     ' ending goes away entirely. Example: "訳" followed by CR and
                                     ' LF has length 3; the length goes 3 → 2 → 1 and only "訳" is
                                     ' kept.
-                                    If Asc(Mid$(strDst, l_LF, 1)) = 10 Then l_LF = l_LF - 1
-                                    If Asc(Mid$(strDst, l_LF, 1)) = 13 Then l_LF = l_LF - 1
+                                    If Asc(Mid$(strDst, l_Dst, 1)) = 10 Then l_Dst = l_Dst - 1
+                                    If Asc(Mid$(strDst, l_Dst, 1)) = 13 Then l_Dst = l_Dst - 1
                                 End If
-                                strDst2 = strDst2 + Left$(strDst, l_LF)
+                                strDst2 = strDst2 + Left$(strDst, l_Dst)
                                 ' A line feed is added back only if the one that ended this
                                 ' segment was not the last character. Example: "AB", LF, "CD" has
                                 ' j = 5 and the LF is at 3, and 3 < 5, so it is added. For "AB",
@@ -732,7 +733,7 @@ err_return2:
 
     Public Function TransAutoShape_Sub(ByVal shapeObj As Microsoft.Office.Interop.Excel.Shape) As Boolean
 
-        Dim i As Long, j As Long, k As Long, s As Long, flg As Boolean, l_LF As Long
+        Dim i As Long, j As Long, k As Long, s As Long, flg As Boolean, l_LF As Long, l_Dst As Long
         Dim strSrc As String, strDst As String, strWork As String, strDst2 As String
 
         On Error GoTo err_return2
@@ -769,14 +770,14 @@ err_return2:
                         strDst = My.Computer.Clipboard.GetText()
                         My.Computer.Clipboard.Clear()
                         If Len(strDst) > 0 Then
-                            For l_LF = 1 To Len(strDst)
-                                If Asc(Mid$(strDst, l_LF, 1)) = 0 Then Exit For
-                            Next l_LF
-                            If l_LF > 0 Then l_LF = l_LF - 1
-                            If Asc(Mid$(strDst, l_LF, 1)) = 10 Then l_LF = l_LF - 1
-                            If Asc(Mid$(strDst, l_LF, 1)) = 13 Then l_LF = l_LF - 1
+                            For l_Dst = 1 To Len(strDst)
+                                If Asc(Mid$(strDst, l_Dst, 1)) = 0 Then Exit For
+                            Next l_Dst
+                            If l_Dst > 0 Then l_Dst = l_Dst - 1
+                            If Asc(Mid$(strDst, l_Dst, 1)) = 10 Then l_Dst = l_Dst - 1
+                            If Asc(Mid$(strDst, l_Dst, 1)) = 13 Then l_Dst = l_Dst - 1
                         End If
-                        strDst2 = strDst2 + Left$(strDst, l_LF)
+                        strDst2 = strDst2 + Left$(strDst, l_Dst)
                         If (k + i) < j Then
                             strDst2 = strDst2 + Chr(10)
                         End If
@@ -807,7 +808,7 @@ err_return2:
 
     Public Function TransTextEffect(ByVal TEObj As Object) As Boolean
         On Error GoTo err_return
-        Dim i As Long, j As Long, k As Long, s As Long, flg As Boolean, l_LF As Long
+        Dim i As Long, j As Long, k As Long, s As Long, flg As Boolean, l_LF As Long, l_Dst As Long
         Dim ShapeObj As Microsoft.Office.Interop.Excel.Shape
         Dim strSrc As String, strDst As String, strWork As String, strDst2 As String, strDst3 As String
         Dim strL_Select As String
@@ -865,15 +866,15 @@ err_return2:
                                 strDst = My.Computer.Clipboard.GetText()
                                 My.Computer.Clipboard.Clear()
                                 If Len(strDst) > 0 Then
-                                    For l_LF = 1 To Len(strDst)
-                                        If Asc(Mid$(strDst, l_LF, 1)) = 0 Then Exit For
-                                    Next l_LF
-                                    If l_LF > 0 Then l_LF = l_LF - 1
+                                    For l_Dst = 1 To Len(strDst)
+                                        If Asc(Mid$(strDst, l_Dst, 1)) = 0 Then Exit For
+                                    Next l_Dst
+                                    If l_Dst > 0 Then l_Dst = l_Dst - 1
 
-                                    If Asc(Mid$(strDst, l_LF, 1)) = 10 Then l_LF = l_LF - 1
-                                    If Asc(Mid$(strDst, l_LF, 1)) = 13 Then l_LF = l_LF - 1
+                                    If Asc(Mid$(strDst, l_Dst, 1)) = 10 Then l_Dst = l_Dst - 1
+                                    If Asc(Mid$(strDst, l_Dst, 1)) = 13 Then l_Dst = l_Dst - 1
                                 End If
-                                strDst2 = strDst2 + Left$(strDst, l_LF)
+                                strDst2 = strDst2 + Left$(strDst, l_Dst)
                                 If (k + i) < j Then
                                     strDst2 = strDst2 + Chr(10)
                                 End If
@@ -914,7 +915,7 @@ err_return:
     '==========================================================
     Public Function TransHeaderFooter(ByVal ASObj As Microsoft.Office.Interop.Excel.Worksheet) As Boolean
         Dim i As Integer, j As Integer, k As Long, F As Integer, B As Integer
-        Dim i_F As Integer, i_B As Long, i_C As Long, i_E As Long, s As Long, flg As Boolean, l_LF As Long, l_Cnt_TF As Long
+        Dim i_F As Integer, i_B As Long, i_C As Long, i_E As Long, i_D As Long, s As Long, flg As Boolean, l_LF As Long, l_Cnt_TF As Long
         Dim strSrc As String, strDst As String, strWork As String, strDst2 As String
         Dim strL_Select As String
         ' Only indices 1 and up are used. Row 1 holds the header parts and row 2 the footer parts;
@@ -1019,15 +1020,15 @@ err_return:
                                     strDst = My.Computer.Clipboard.GetText()
                                     My.Computer.Clipboard.Clear()
                                     If Len(strDst) > 0 Then
-                                        For i_E = 1 To Len(strDst)
-                                            If Asc(Mid$(strDst, i_E, 1)) = 0 Then Exit For
-                                        Next i_E
-                                        If i_E > 0 Then i_E = i_E - 1
+                                        For i_D = 1 To Len(strDst)
+                                            If Asc(Mid$(strDst, i_D, 1)) = 0 Then Exit For
+                                        Next i_D
+                                        If i_D > 0 Then i_D = i_D - 1
 
-                                        If Asc(Mid$(strDst, i_E, 1)) = 10 Then i_E = i_E - 1
-                                        If Asc(Mid$(strDst, i_E, 1)) = 13 Then i_E = i_E - 1
+                                        If Asc(Mid$(strDst, i_D, 1)) = 10 Then i_D = i_D - 1
+                                        If Asc(Mid$(strDst, i_D, 1)) = 13 Then i_D = i_D - 1
                                     End If
-                                    strAnswer = strAnswer + Left$(strDst, i_E)
+                                    strAnswer = strAnswer + Left$(strDst, i_D)
                                     If (i_B + k) < i_C Then
                                         strAnswer = strAnswer + Chr(10)
                                     End If

@@ -520,6 +520,9 @@ EXPORT int JSWordClipTransClip(const char *pszFn, int bmRet, int nComm)
     in = clip_get();
     if (!in) return RC_CLIP_READ;
     if (in[0] == 0) { free(in); return 0; }
+    /* a copied cell ends in CR LF, Excel's row end: the translation is of the text alone */
+    n = (int)strlen(in);
+    if (n >= 2 && in[n - 2] == '\r' && in[n - 1] == '\n') in[n - 2] = 0;
 
     pthread_mutex_lock(&g_lock);
     out = translate(s, t, in);
