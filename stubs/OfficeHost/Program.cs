@@ -1,12 +1,13 @@
 // Stand-in for Office's window: the add-in's ribbon (groups, buttons and menus by their labels)
 // above a plain view of the document and a field for the current selection.
 //   mono OfficeHost.exe <add-in dll> <document file>
+//   mono OfficeHost.exe --batch <add-in dll> <source file> <target file> <direction 0-3>
+//     plays the outside program that drives the add-in's batch (prints progress and TransRes)
 using System;
 using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
 using Microsoft.Office.Tools.Ribbon;
-using Excel = Microsoft.Office.Interop.Excel;
 
 namespace OfficeHost
 {
@@ -15,9 +16,17 @@ namespace OfficeHost
         [STAThread]
         public static int Main(string[] args)
         {
-            if (args.Length < 2)
+            if (args.Length == 5 && args[0] == "--batch")
             {
-                Console.Error.WriteLine("usage: mono OfficeHost.exe <add-in dll> <document file>");
+                var res = Session.RunBatch(Session.LoadAddIn(args[1]), args[2], args[3], args[4],
+                    (kind, value) => Console.WriteLine((kind == 1 ? "progress max " : "progress ") + value));
+                Console.WriteLine("TransRes " + res);
+                return res == "OK" ? 0 : 1;
+            }
+            if (args.Length != 2)
+            {
+                Console.Error.WriteLine("usage: mono OfficeHost.exe <add-in dll> <document file>\n" +
+                    "       mono OfficeHost.exe --batch <add-in dll> <source file> <target file> <direction 0-3>");
                 return 2;
             }
             Application.EnableVisualStyles();
@@ -32,8 +41,7 @@ namespace OfficeHost
         readonly Session session;
         readonly FlowLayoutPanel ribbon = new FlowLayoutPanel { Dock = DockStyle.Top, AutoSize = true, Padding = new Padding(4) };
         readonly TextBox view = new TextBox { Dock = DockStyle.Fill, Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Both, WordWrap = false };
-        readonly TextBox selection = new TextBox { Width = 160 };
-        readonly ComboBox sheets = new ComboBox { Width = 160, DropDownStyle = ComboBoxStyle.DropDownList };
+        readonly TextBox selection = new TextBox { Width = 200 };
 
         public HostForm(Session session)
         {
@@ -45,8 +53,7 @@ namespace OfficeHost
             select.Click += (s, e) => Run(() => session.Select(selection.Text));
             var save = new Button { Text = "Save", AutoSize = true };
             save.Click += (s, e) => Run(() => session.Save());
-            sheets.SelectionChangeCommitted += (s, e) => Run(() => ((Excel.Worksheet)((Excel.Application)session.Application).Worksheets[sheets.SelectedItem]).Activate());
-            bar.Controls.AddRange(new Control[] { new Label { Text = "Selection", AutoSize = true, Margin = new Padding(3, 8, 3, 3) }, selection, select, sheets, save });
+            bar.Controls.AddRange(new Control[] { new Label { Text = "Selection", AutoSize = true, Margin = new Padding(3, 8, 3, 3) }, selection, select, save });
             Controls.Add(view);
             Controls.Add(bar);
             Controls.Add(ribbon);
@@ -69,13 +76,6 @@ namespace OfficeHost
             {
                 ribbon.Controls.Add(new Label { Text = group.Label, AutoSize = true, Font = new Font(Font, FontStyle.Bold), Margin = new Padding(3, 8, 3, 3) });
                 foreach (var c in group.Items) ribbon.Controls.Add(ControlFor(c));
-            }
-            if (session.Application is Excel.Application xl && xl.ActiveWorkbook != null)
-            {
-                sheets.Items.Clear();
-                foreach (Excel.Worksheet w in xl.Worksheets) sheets.Items.Add(w.Name);
-                sheets.SelectedItem = ((Excel.Worksheet)xl.ActiveSheet)?.Name;
-                selection.Text = (xl.Selection as Excel.Range)?.Address.Replace("$", "") ?? "";
             }
             view.Text = session.Describe().Replace("\n", "\r\n");
             view.Select(0, 0);

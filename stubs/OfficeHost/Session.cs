@@ -7,10 +7,9 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Reflection;
-using System.Text;
 using Microsoft.Office.Tools;
 using Microsoft.Office.Tools.Ribbon;
-using Excel = Microsoft.Office.Interop.Excel;
+using Microsoft.Win32;
 
 namespace OfficeHost
 {
@@ -20,9 +19,23 @@ namespace OfficeHost
         public IAddInEntryPoint AddIn { get; private set; }
         public List<OfficeRibbonBase> Ribbons { get; private set; }
         public string DocumentPath { get; private set; }
+        public IDocumentKind Kind { get; private set; }
+
+        static readonly IDocumentKind[] Kinds = typeof(Session).Assembly.GetTypes()
+            .Where(t => typeof(IDocumentKind).IsAssignableFrom(t) && !t.IsInterface)
+            .Select(t => (IDocumentKind)Activator.CreateInstance(t)).ToArray();
+
+        /// <summary>The application whose files have this root element.</summary>
+        static IDocumentKind KindOf(string path)
+        {
+            var root = System.Xml.Linq.XElement.Load(path).Name.LocalName;
+            return Kinds.FirstOrDefault(k => k.RootElement == root) ?? throw new ArgumentException("Unknown document: " + path);
+        }
 
         /// <summary>Opens the document, loads the add-in and shows its ribbons, as Office does at start.</summary>
-        public static Session Start(string addInPath, string documentPath)
+        public static Session Start(string addInPath, string documentPath) => Start(LoadAddIn(addInPath), documentPath);
+
+        public static Assembly LoadAddIn(string addInPath)
         {
             // The add-in's folder is where its own dependencies are found, as for an add-in in Office.
             var dir = Path.GetDirectoryName(Path.GetFullPath(addInPath));
@@ -31,14 +44,23 @@ namespace OfficeHost
                 var p = Path.Combine(dir, new AssemblyName(e.Name).Name + ".dll");
                 return File.Exists(p) ? Assembly.LoadFrom(p) : null;
             };
-            return Start(Assembly.LoadFrom(Path.GetFullPath(addInPath)), documentPath);
+            return Assembly.LoadFrom(Path.GetFullPath(addInPath));
         }
 
         /// <summary>The same with an add-in already loaded (the tests').</summary>
         public static Session Start(Assembly asm, string documentPath)
         {
-            var s = new Session { DocumentPath = Path.GetFullPath(documentPath) };
-            s.Application = OpenDocument(s.DocumentPath);
+            var s = new Session { DocumentPath = Path.GetFullPath(documentPath), Kind = KindOf(documentPath) };
+            s.Application = s.Kind.CreateApplication();
+            s.Kind.Open(s.Application, s.DocumentPath);
+            s.Load(asm);
+            return s;
+        }
+
+        /// <summary>Creates the add-in's ThisAddIn, raises Startup, creates the ribbons and raises Load.</summary>
+        void Load(Assembly asm)
+        {
+            var s = this;
             var type = asm.GetTypes().First(t => typeof(AddInBase).IsAssignableFrom(t) && !t.IsAbstract);
             var ctor = type.GetConstructors().OrderByDescending(c => c.GetParameters().Length).First();
             var args = ctor.GetParameters().Length == 2 ? new object[] { new HostFactory(), s } : new object[0];
@@ -47,16 +69,47 @@ namespace OfficeHost
             s.Ribbons = s.AddIn.CreateRibbons().ToList();
             s.AddIn.OnStartup();
             foreach (var r in s.Ribbons) r.RaiseLoad();
-            return s;
         }
 
         public object GetService(Type serviceType) => serviceType.IsInstanceOfType(Application) ? Application : null;
 
-        static object OpenDocument(string path)
+        /// <summary>
+        /// Plays the outside program that drives the add-in's batch: writes the inputs under the
+        /// add-in's registry key (direction, source and target files, its window for progress
+        /// messages), starts the application with no document, calls batch through the add-in's
+        /// automation object, then reads TransRes. progress gets each (kind, value) message.
+        /// </summary>
+        public static string RunBatch(Assembly asm, string source, string target, string direction, Action<int, int> progress)
         {
-            var app = new Excel.Application();
-            app.Workbooks.Open(path);
-            return app;
+            var s = new Session { DocumentPath = Path.GetFullPath(source), Kind = KindOf(source) };
+            s.Application = s.Kind.CreateApplication();
+            s.Load(asm);
+            var key = @"HKEY_CURRENT_USER\Software\Quatevel\jBeijing7\" + s.Kind.RegistryKey;
+            using (var window = new ProgressWindow(progress))
+            {
+                Registry.SetValue(key, "TransDir", direction);
+                Registry.SetValue(key, "TransSrc", Path.GetFullPath(source));
+                Registry.SetValue(key, "TransDst", Path.GetFullPath(target));
+                Registry.SetValue(key, "TransPHWND", (int)window.Handle, RegistryValueKind.DWord);
+                Registry.SetValue(key, "TransRes", "");
+                var utilities = s.AddIn.RequestComAddInAutomationService();
+                utilities.GetType().GetMethod("batch").Invoke(utilities, null);
+                System.Windows.Forms.Application.DoEvents();
+            }
+            s.Close();
+            return (string)Registry.GetValue(key, "TransRes", "");
+        }
+
+        /// <summary>The outside program's window: receives the add-in's progress messages (WM_USER + 30).</summary>
+        class ProgressWindow : System.Windows.Forms.Form
+        {
+            readonly Action<int, int> progress;
+            public ProgressWindow(Action<int, int> progress) { this.progress = progress; CreateHandle(); }
+            protected override void WndProc(ref System.Windows.Forms.Message m)
+            {
+                if (m.Msg == 0x400 + 30) progress((int)m.WParam, (int)m.LParam);
+                else base.WndProc(ref m);
+            }
         }
 
         public IEnumerable<RibbonControl> Controls => Ribbons.SelectMany(r => r.AllControls());
@@ -68,74 +121,18 @@ namespace OfficeHost
         public void Click(string label) => Control(label).PerformClick();
 
         /// <summary>What the user selects in the document, e.g. "A1:B3" on the active sheet.</summary>
-        public void Select(string selection)
-        {
-            if (Application is Excel.Application xl) ((Excel.Worksheet)xl.ActiveSheet).Range(selection).Select();
-        }
+        public void Select(string selection) => Kind.Select(Application, selection);
 
         /// <summary>Saves the active document; a new one is saved beside the opened file under its own name.</summary>
-        public string Save()
-        {
-            if (Application is Excel.Application xl)
-            {
-                var wb = xl.ActiveWorkbook;
-                if (wb.FullName == null) wb.SaveAs(Path.Combine(Path.GetDirectoryName(DocumentPath), wb.Name + ".xml"));
-                else wb.Save();
-                return wb.FullName;
-            }
-            return null;
-        }
+        public string Save() => Kind.Save(Application, DocumentPath);
+
+        public string Describe() => Kind.Describe(Application);
 
         /// <summary>Office closes: the ribbons' Close, then the add-in's Shutdown.</summary>
         public void Close()
         {
             foreach (var r in Ribbons) r.RaiseClose();
             AddIn.OnShutdown();
-        }
-
-        /// <summary>A plain view of the document: the active workbook's sheets, cells, shapes and headers.</summary>
-        public string Describe()
-        {
-            var sb = new StringBuilder();
-            if (Application is Excel.Application xl)
-            {
-                foreach (Excel.Workbook b in xl.Workbooks) sb.AppendLine((b == xl.ActiveWorkbook ? "* " : "  ") + b.Name);
-                var wb = xl.ActiveWorkbook;
-                if (wb == null) return sb.ToString();
-                sb.AppendLine("sheets: " + string.Join(", ", wb.Worksheets.Cast<Excel.Worksheet>().Select(w => (w == wb.ActiveSheet ? "*" : "") + w.Name)));
-                var ws = (Excel.Worksheet)wb.ActiveSheet;
-                if (ws == null) return sb.ToString();
-                sb.AppendLine("selection: " + ((xl.Selection as Excel.Range)?.Address ?? ""));
-                foreach (Excel.Range c in ws.UsedRange)
-                    if (c.Text.Length > 0) sb.AppendLine(c.Address.Replace("$", "") + "\t" + c.Text + "\t[" + c.Font.Name + "]");
-                void shapes(Excel.Shapes list, string indent)
-                {
-                    foreach (Excel.Shape sh in list)
-                    {
-                        sb.AppendLine(indent + sh.Type + " " + sh.Name + ": " + sh.Store.Text.Replace("\n", " / ") + " [" + sh.Store.FontName + "]");
-                        shapes(sh.GroupItems, indent + "  ");
-                        if (sh.Chart != null)
-                        {
-                            if (sh.Chart.HasTitle) sb.AppendLine(indent + "  title: " + sh.Chart.ChartTitle.Text + " [" + (sh.Chart.ChartTitle.Store.FontNameFarEast ?? sh.Chart.ChartTitle.Store.FontName) + "]");
-                            shapes(sh.Chart.Shapes, indent + "  ");
-                        }
-                        if (sh.SmartArt != null) nodes(sh.SmartArt.Nodes, indent + "  ");
-                    }
-                }
-                void nodes(Microsoft.Office.Core.SmartArtNodes list, string indent)
-                {
-                    foreach (Microsoft.Office.Core.SmartArtNode n in list)
-                    {
-                        sb.AppendLine(indent + "node: " + n.Store.Text + " [" + (n.Store.FontNameFarEast ?? n.Store.FontName) + "]");
-                        nodes(n.Nodes, indent + "  ");
-                    }
-                }
-                shapes(ws.Shapes, "");
-                var p = ws.PageSetup;
-                sb.AppendLine("header: " + p.LeftHeader + " | " + p.CenterHeader + " | " + p.RightHeader);
-                sb.AppendLine("footer: " + p.LeftFooter + " | " + p.CenterFooter + " | " + p.RightFooter);
-            }
-            return sb.ToString();
         }
     }
 }

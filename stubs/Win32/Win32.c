@@ -4,8 +4,11 @@
  *   GetDC / ReleaseDC          a dummy screen DC
  *   EnumFontFamiliesExA        one callback for the named family, its FONTSIGNATURE code-page
  *                              bits taken from fontconfig's language coverage of the family
+ *   PostMessageA               posts to Mono's own WinForms message queue (XplatUI.PostMessage,
+ *                              reached through Mono's embedding API), so the window receives it
  */
 #include <fontconfig/fontconfig.h>
+#include <dlfcn.h>
 #include <string.h>
 #include <stdint.h>
 
@@ -70,4 +73,23 @@ EXPORT int EnumFontFamiliesExA(void *hdc, const unsigned char *logFont, FONTENUM
     memset(ntme, 0, sizeof ntme);
     memcpy(ntme + NTM_FONTSIG_CSB0, &bits, 4);
     return proc(elfe, ntme, 4 /* TRUETYPE_FONTTYPE */, lParam);
+}
+
+/* PostMessageA runs on a managed thread (a P/Invoke), so the embedding API can be called at once */
+EXPORT int PostMessageA(intptr_t hwnd, int msg, intptr_t wParam, intptr_t lParam)
+{
+    void *(*image_loaded)(const char *) = dlsym(RTLD_DEFAULT, "mono_image_loaded");
+    void *(*class_from_name)(void *, const char *, const char *) = dlsym(RTLD_DEFAULT, "mono_class_from_name");
+    void *(*method_from_name)(void *, const char *, int) = dlsym(RTLD_DEFAULT, "mono_class_get_method_from_name");
+    void *(*runtime_invoke)(void *, void *, void **, void **) = dlsym(RTLD_DEFAULT, "mono_runtime_invoke");
+    void *(*object_unbox)(void *) = dlsym(RTLD_DEFAULT, "mono_object_unbox");
+    void *img, *klass, *method, *exc = 0, *ret;
+    void *args[4] = { &hwnd, &msg, &wParam, &lParam };
+
+    if (!image_loaded || !class_from_name || !method_from_name || !runtime_invoke || !object_unbox) return 0;
+    if (!(img = image_loaded("System.Windows.Forms"))) return 0;
+    if (!(klass = class_from_name(img, "System.Windows.Forms", "XplatUI"))) return 0;
+    if (!(method = method_from_name(klass, "PostMessage", 4))) return 0;
+    ret = runtime_invoke(method, 0, args, &exc);
+    return !exc && ret && *(unsigned char *)object_unbox(ret);
 }
