@@ -45,11 +45,11 @@ Partial Module MIVAREX_ExportTMDic
         ' Excel raises an error when the range holds no constant cells, so an empty or
         ' formula-only selection ends here.
         oSpecialCells = oExcel.ActiveWindow.RangeSelection.SpecialCells(Excel.XlCellType.xlCellTypeConstants)
-        ' Saved now because the next On Error statement resets Err.
+        ' Saved now, with the message, because the next On Error statement resets Err.
         errNo = Err.Number
+        erritems = "ｴﾗｰ番号 " & Str(Err.Number) & Err.Source & " でｴﾗｰが発生しました。" & vbCr & Err.Description
         On Error GoTo 0
         If errNo <> 0 Then
-            erritems = "ｴﾗｰ番号 " & Str(Err.Number) & Err.Source & " でｴﾗｰが発生しました。" & vbCr & Err.Description
             MsgBox(erritems, MsgBoxStyle.OkOnly, "エラー")
             Exit Sub
         End If

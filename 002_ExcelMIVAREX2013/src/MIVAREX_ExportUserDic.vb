@@ -18,7 +18,7 @@ Module MIVAREX_ExportUserDic
         End If
 
 
-        Dim ws As Excel.Worksheet, idx As Integer
+        Dim ws As Excel.Worksheet, idx As Integer, firstIdx As Integer
         Dim WsSheet As Integer 'workbookの枚数
         Dim rowCnt As Integer
         Dim rng As Excel.Range
@@ -33,6 +33,7 @@ Module MIVAREX_ExportUserDic
         idx = oExcel.ActiveWorkbook.ActiveSheet.Index 'アクティブシートのｲﾝﾃﾞｯｸｽ
         WsSheet = oExcel.ActiveWorkbook.Worksheets.Count 'シートの枚数
         ws = oExcel.ActiveWorkbook.Worksheets(idx) 'アクティブシート
+        firstIdx = idx
 
 
 
@@ -50,7 +51,7 @@ Module MIVAREX_ExportUserDic
             St_row = 0
 
             rowCnt = 1 'セル選択範囲の行数
-            idx = 1
+            idx = firstIdx
             Do
                 ' Rows wrap every 65536 so n counts across sheets: n = 65537 gives row 1 of the
                 ' next sheet.
@@ -89,9 +90,10 @@ Module MIVAREX_ExportUserDic
                     tangocol2 = 2
                 End If
 
-                ' The export pass walks sheets from index 1, advancing at the same 65536-row
-                ' boundary as the scan.
-                idx = 1
+                ' The export pass reads the same sheets as the scan, from the active one, advancing
+                ' at the same 65536-row boundary.
+                idx = firstIdx
+                ws = oExcel.ActiveWorkbook.Sheets(idx)
                 For n = 1 To St_row
                     prow = (n - 1) Mod 65536 + 1 'Excelの処理する行を求める
                     yomi2 = ws.Cells(prow, yomicol2).Value
@@ -134,7 +136,7 @@ ExitSub:
         End If
 
 
-        Dim ws As Excel.Worksheet, idx As Integer
+        Dim ws As Excel.Worksheet, idx As Integer, firstIdx As Integer
         Dim WsSheet As Integer 'workbookの枚数
         Dim rowCnt As Integer
         Dim rng As Excel.Range
@@ -148,6 +150,7 @@ ExitSub:
         idx = oExcel.ActiveWorkbook.ActiveSheet.Index 'アクティブシートのｲﾝﾃﾞｯｸｽ
         WsSheet = oExcel.ActiveWorkbook.Worksheets.Count 'シートの枚数
         ws = oExcel.ActiveWorkbook.Worksheets(idx) 'アクティブシート
+        firstIdx = idx
 
 
 
@@ -166,7 +169,7 @@ ExitSub:
             St_row = 0
 
             rowCnt = 1 'セル選択範囲の行数
-            idx = 1
+            idx = firstIdx
             Do
                 prow = (n - 1) Mod 65536 + 1 'Excelの処理する行を求める
                 ' Only the first two columns decide where the rows end here.
@@ -201,7 +204,8 @@ ExitSub:
                     hinshi = "名詞"
                 End If
 
-                idx = 1
+                idx = firstIdx
+                ws = oExcel.ActiveWorkbook.Sheets(idx)
                 For n = 1 To St_row
                     prow = (n - 1) Mod 65536 + 1 'Excelの処理する行を求める
                     '丸ごと空白項目をスキップする

@@ -577,8 +577,10 @@ EndSub:
         End Select
 
         ' The saved index may be larger than this product's list. For example, 5 may be saved
-        ' while case 1 gives only two entries; the selection then falls back to entry 1.
+        ' while case 1 gives only two entries; the selection then falls back to entry 1, and
+        ' regDataNew, which the jobs and the engine read, takes the same entry.
         If (nCJ_JCSel > L_Select_Num) Then nCJ_JCSel = 1
+        regDataNew.nCJJC_Sel = nCJ_JCSel
         TransMethodBtn.Label = L_Select_Str(nCJ_JCSel)
         '**** Registry Avidence for Setup Only ********
         JL4RegWriteString("TransPreParations", "GO", &H80000001, "Software\Quatevel\jBeijing7\EXCEL")

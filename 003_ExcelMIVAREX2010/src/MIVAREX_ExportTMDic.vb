@@ -50,13 +50,13 @@ Partial Module MIVAREX_ExportTMDic
         ''範囲選択された翻訳メモリ部分を取り出し
         rngCellTR = oExcel.ActiveWindow.RangeSelection.SpecialCells(Excel.XlCellType.xlCellTypeConstants)
 
-        ' Err.Number is saved first because the On Error statement that follows resets the Err
-        ' object.
+        ' Err.Number and the message are saved first because the On Error statement that follows
+        ' resets the Err object.
         iEcheck = Err.Number
+        strErrMsg = "ｴﾗｰ番号 " & Str(Err.Number) & Err.Source & " でｴﾗｰが発生しました。" & vbCr & Err.Description
         On Error GoTo 0
 
         If iEcheck <> 0 Then   'エラーが発生した
-            strErrMsg = "ｴﾗｰ番号 " & Str(Err.Number) & Err.Source & " でｴﾗｰが発生しました。" & vbCr & Err.Description
             MsgBox(strErrMsg, vbOKOnly, "エラー")
             Exit Sub
         End If

@@ -9,13 +9,14 @@ Module MIVAREX_ExportUserDic
         Dim sheet As Excel.Worksheet
         Dim v As Object
         Dim hde As Integer
-        Dim Line, j, Line1, Line2, iSheet As Integer
+        Dim Line, j, Line1, Line2, iSheet, iFirst As Integer
         Dim j1, j2, j3, j4 As Integer
         Dim dicCheck, dicCheck2 As Boolean
         Dim ValYomiFile, ValYomiDisplayFile, ValHinshi, ValSubHinshi As String
         On Error GoTo Err
         If oExcel.ActiveWorkbook Is Nothing Then oExcel.Workbooks.Add()
         j = oExcel.ActiveWorkbook.ActiveSheet.Index
+        iFirst = j
         Line1 = oExcel.ActiveWorkbook.Worksheets.Count
         sheet = oExcel.ActiveWorkbook.Worksheets(j)
         CType(sheet, Excel._Worksheet).Activate()
@@ -25,7 +26,7 @@ Module MIVAREX_ExportUserDic
             Line2 = 1
             Line = 0
             j = 1
-            iSheet = 1
+            iSheet = iFirst
             Do
                 ' j counts rows across all sheets, and Line2 is the row within the current sheet.
                 ' For example, j = 65,537 gives row 1 of the next sheet.
@@ -58,7 +59,9 @@ Module MIVAREX_ExportUserDic
                     j1 = 3
                     j2 = 4
                 End If
-                iSheet = 1
+                ' The export reads the same sheets as the count, from the active one.
+                iSheet = iFirst
+                sheet = oExcel.ActiveWorkbook.Sheets(iSheet)
                 For j = 1 To Line
                     Line2 = (CInt(j) - 1) Mod 65536 + 1
                     ValYomiFile = sheet.Cells(Line2, j3).Value
@@ -94,13 +97,14 @@ Err:
         Dim sheet As Excel.Worksheet
         Dim v As Object
         Dim hde As Integer
-        Dim Line, j, Line1, Line2, iSheet As Integer
+        Dim Line, j, Line1, Line2, iSheet, iFirst As Integer
         Dim j1, j2 As Integer
         Dim dicCheck, dicCheck2 As Boolean
         Dim ValYomiFile, ValYomiDisplayFile, ValHinshi, ValSubHinshi As String
         On Error GoTo Err
         If oExcel.ActiveWorkbook Is Nothing Then oExcel.Workbooks.Add()
         j = oExcel.ActiveWorkbook.ActiveSheet.Index
+        iFirst = j
         Line1 = oExcel.ActiveWorkbook.Worksheets.Count
         sheet = oExcel.ActiveWorkbook.Worksheets(j)
         CType(sheet, Excel._Worksheet).Activate()
@@ -110,7 +114,7 @@ Err:
             Line2 = 1
             Line = 0
             j = 1
-            iSheet = 1
+            iSheet = iFirst
             Do
                 Line2 = (CInt(j) - 1) Mod 65536 + 1
                 ' Only columns 1 and 2 decide where counting stops.
@@ -139,7 +143,9 @@ Err:
                     j1 = 2
                     ValSubHinshi = "名詞"
                 End If
-                iSheet = 1
+                ' The export reads the same sheets as the count, from the active one.
+                iSheet = iFirst
+                sheet = oExcel.ActiveWorkbook.Sheets(iSheet)
                 For j = 1 To Line
                     Line2 = (CInt(j) - 1) Mod 65536 + 1
                     ValYomiFile = sheet.Cells(Line2, j2).Value

@@ -49,6 +49,7 @@ namespace Microsoft.Office.Core
         readonly TextStore store;
         readonly int start;
         int length;
+        bool characters;
         public TextRange2(TextStore store, int start, int length) { this.store = store; this.start = start; this.length = length; }
 
         public string Text
@@ -57,7 +58,8 @@ namespace Microsoft.Office.Core
             set { store.Text = store.Text.Substring(0, start) + (value ?? "") + store.Text.Substring(System.Math.Min(start + length, store.Text.Length)); length = (value ?? "").Length; }
         }
         public int Length => Text.Length;
-        public int Count => 1;
+        /// <summary>1; for a range that Characters returned, its number of characters, as Office counts.</summary>
+        public int Count => characters ? Length : 1;
         public Font2 Font => new Font2(store);
         public MsoLanguageID LanguageID { get => (MsoLanguageID)store.LanguageID; set => store.LanguageID = (int)value; }
 
@@ -66,8 +68,14 @@ namespace Microsoft.Office.Core
         {
             int s = Start < 1 ? 0 : System.Math.Min(Start - 1, this.length);
             int l = Length < 0 ? this.length - s : System.Math.Min(Length, this.length - s);
-            return new TextRange2(store, start + s, l);
+            return new TextRange2(store, start + s, l) { characters = true };
         }
+
+        /// <summary>Characters(Start, Length) as Visual Basic calls it: the same as get_Characters.</summary>
+        public TextRange2 Characters(int Start = -1, int Length = -1) => get_Characters(Start, Length);
+
+        /// <summary>The default member, TextRange(Start, Length): the same as Characters.</summary>
+        public TextRange2 this[int Start, int Length] => get_Characters(Start, Length);
 
         public void Copy() { Clipboard.Clear(); if (Text.Length > 0) Clipboard.SetText(Text); }
 

@@ -557,7 +557,11 @@ namespace Microsoft.Office.Interop.Excel
         }
     }
 
-    public class GroupShapes : Shapes { }
+    public class GroupShapes : Shapes
+    {
+        /// <summary>Item(Index), as C# calls it: the same shape as the indexer.</summary>
+        public Shape Item(object Index) => this[Index];
+    }
 
     /// <summary>
     /// A text box, auto shape, callout, WordArt, group, chart or SmartArt. Its text and font live in
@@ -571,19 +575,24 @@ namespace Microsoft.Office.Interop.Excel
         public TextFrame TextFrame => new TextFrame(Store);
         public TextFrame2 TextFrame2 => new TextFrame2(Store);
         public TextEffectFormat TextEffect => new TextEffectFormat(Store);
-        public GroupShapes GroupItems { get; } = new GroupShapes();
+        readonly GroupShapes groupItems = new GroupShapes();
+        /// <summary>A group's shapes; for SmartArt, one shape per node (depth first) on the node's own text.</summary>
+        public GroupShapes GroupItems => SmartArt == null ? groupItems : NodeShapes(SmartArt.Nodes, new GroupShapes());
         public Chart Chart { get; private set; }
         public SmartArt SmartArt { get; private set; }
         public MsoTriState HasChart => Chart != null ? MsoTriState.msoTrue : MsoTriState.msoFalse;
         public MsoTriState HasSmartArt => SmartArt != null ? MsoTriState.msoTrue : MsoTriState.msoFalse;
         public void Select(object Replace = null) { }
 
+        public Shape() { }
+        Shape(TextStore store) { Store = store; }
+
         internal XElement ToXml()
         {
             var x = new XElement("shape", new XAttribute("type", Type), new XAttribute("name", Name ?? ""));
             if (Store.Text.Length > 0) x.SetAttributeValue("text", Store.Text);
             if (Store.FontName != null) x.SetAttributeValue("font", Store.FontName);
-            x.Add(GroupItems.List.Select(s => s.ToXml()));
+            x.Add(groupItems.List.Select(s => s.ToXml()));
             if (Chart != null)
             {
                 if (Chart.HasTitle) x.Add(Chart.ChartTitle.ToXml());
@@ -591,6 +600,16 @@ namespace Microsoft.Office.Interop.Excel
             }
             if (SmartArt != null) x.Add(SmartArt.Nodes.List.Select(NodeXml));
             return x;
+        }
+
+        static GroupShapes NodeShapes(SmartArtNodes nodes, GroupShapes items)
+        {
+            foreach (var n in nodes.List)
+            {
+                items.List.Add(new Shape(n.Store) { Type = MsoShapeType.msoAutoShape });
+                NodeShapes(n.Nodes, items);
+            }
+            return items;
         }
 
         static XElement NodeXml(SmartArtNode n)
@@ -618,7 +637,7 @@ namespace Microsoft.Office.Interop.Excel
             var s = new Shape { Name = (string)x.Attribute("name"), Type = (MsoShapeType)Enum.Parse(typeof(MsoShapeType), (string)x.Attribute("type")) };
             s.Store.Text = (string)x.Attribute("text") ?? "";
             s.Store.FontName = (string)x.Attribute("font");
-            if (s.Type == MsoShapeType.msoGroup) s.GroupItems.List.AddRange(x.Elements("shape").Select(FromXml));
+            if (s.Type == MsoShapeType.msoGroup) s.groupItems.List.AddRange(x.Elements("shape").Select(FromXml));
             if (s.Type == MsoShapeType.msoChart)
             {
                 s.Chart = new Chart();
@@ -642,8 +661,8 @@ namespace Microsoft.Office.Interop.Excel
         /// <summary>Characters(Start, Length), 1-based; no arguments: all of the text.</summary>
         public Characters Characters(object Start = null, object Length = null)
         {
-            int s = Start == null ? 1 : Convert.ToInt32(Start);
-            int l = Length == null ? store.Text.Length - s + 1 : Convert.ToInt32(Length);
+            int s = Start == null || Start is System.Reflection.Missing ? 1 : Convert.ToInt32(Start);
+            int l = Length == null || Length is System.Reflection.Missing ? store.Text.Length - s + 1 : Convert.ToInt32(Length);
             return new Characters(store, s - 1, l);
         }
     }
@@ -672,7 +691,14 @@ namespace Microsoft.Office.Interop.Excel
         public string FontName { get => store.FontName; set => store.FontName = value; }
     }
 
-    public class Chart
+    public interface _Chart
+    {
+        Shapes Shapes { get; }
+        bool HasTitle { get; set; }
+        ChartTitle ChartTitle { get; }
+    }
+
+    public class Chart : _Chart
     {
         public Shapes Shapes { get; } = new Shapes();
         public bool HasTitle { get; set; }
