@@ -499,7 +499,7 @@ AllTransEndProc:
     ''' is translated or the range is split around its footnotes and endnotes so that each note
     ''' is translated separately.
     ''' </summary>
-    Private Function ATOneParagraphProc(ByVal MyParagraph As Word.Paragraph, _
+    Friend Function ATOneParagraphProc(ByVal MyParagraph As Word.Paragraph, _
                                          ByVal i As Long, _
                                          ByVal ShapeCount As Long, _
                                          ByVal imgLoop As Long, _
@@ -537,6 +537,7 @@ AllTransEndProc:
         Dim WorkMyRange As Word.Range
         Dim OrgMyRange As Word.Range
         Dim SelMyRange As Word.Range
+        Dim FENRange As Word.Range = Nothing
         Dim FontChngWk As Single
         Dim LinecntWk As Int32
         Dim LineChar_Count As Int32
@@ -594,7 +595,7 @@ AllTransEndProc:
                             MyParagraph.Range.InlineShapes(ll).Select()
                             oWord.Selection.Cut()
                             MyParagraph.Range.Select()
-                            oWord.Selection.SetRange(ll - 1, ll - 1)
+                            oWord.Selection.SetRange(MyParagraph.Range.Start + ll - 1, MyParagraph.Range.Start + ll - 1)
                             oWord.Selection.Paste()
                             MyParagraph.Range.InlineShapes(ll).Height = Findshape_Height
                             MyParagraph.Range.InlineShapes(ll).Width = Findshape_Width
@@ -1194,32 +1195,33 @@ AllTransEndProc:
                                 wkTrans = JSWordKjdllState(COMJB7_Lib.L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
                                 Select Case FESel(ss)
                                     Case 1
-                                        SelMyRange.Footnotes(FENIndex(ss)).Range.Copy()
+                                        FENRange = SelMyRange.Footnotes(FENIndex(ss)).Range
                                     Case 2
-                                        SelMyRange.Endnotes(FENIndex(ss)).Range.Copy()
+                                        FENRange = SelMyRange.Endnotes(FENIndex(ss)).Range
                                     Case 3
-                                        SelMyRange.Comments(FENIndex(ss)).Range.Copy()
+                                        FENRange = SelMyRange.Comments(FENIndex(ss)).Range
                                 End Select
+                                FENRange.Copy()
 
                                 'Fort EndNote言語ID入れる
                                 ATFEC_Proc(SelMyRange, FESel(ss), FENIndex(ss), True)
 
                                 'Fort EndNote部分翻訳折り返し 2008.05.16
                                 If regDataNew.bFSReflex Then
-                                    LinecntWk = SelMyRange.Text.Length
+                                    LinecntWk = FENRange.Text.Length
                                     If LinecntWk > 100 Then
                                         LinecntWk = 100         'オーバーフロー対応！！！　2019/8/19
                                     End If
                                     LineChar_Count = 1
-                                    OneLineFontSize(1) = SelMyRange.Characters(1).Font.Size
+                                    OneLineFontSize(1) = FENRange.Characters(1).Font.Size
                                     OneLineFontChngPoint(1) = 1
                                     If LinecntWk > 1 Then
                                         For xx_mm = 2 To LinecntWk
                                             Try
                                                 '前の文字と異なってたら、キャラクタの配列に加えて
-                                                If SelMyRange.Characters(xx_mm).Font.Size <> OneLineFontSize(LineChar_Count) Then
+                                                If FENRange.Characters(xx_mm).Font.Size <> OneLineFontSize(LineChar_Count) Then
                                                     LineChar_Count = LineChar_Count + 1
-                                                    OneLineFontSize(LineChar_Count) = WorkMyRange.Characters(xx_mm).Font.Size
+                                                    OneLineFontSize(LineChar_Count) = FENRange.Characters(xx_mm).Font.Size
                                                     OneLineFontChngPoint(LineChar_Count) = xx_mm
                                                 End If
                                             Catch ex As Exception
@@ -1258,7 +1260,7 @@ AllTransEndProc:
                                     If regDataNew.bFSReflex Then
                                         iiWk = 1
                                         FontChngWk = OneLineFontSize(iiWk)
-                                        For ll_iiXX = 1 To SelMyRange.Text.Length
+                                        For ll_iiXX = 1 To FENRange.Text.Length
                                             If OneLineFontChngPoint(iiWk) = ll_iiXX Then
                                                 FontChngWk = OneLineFontSize(iiWk)
                                                 If iiWk < LineChar_Count Then
@@ -1266,7 +1268,7 @@ AllTransEndProc:
                                                 End If
                                             End If
 
-                                            SelMyRange.Characters(ll_iiXX).Font.Size = FontChngWk
+                                            FENRange.Characters(ll_iiXX).Font.Size = FontChngWk
                                         Next ll_iiXX
                                     End If
 
@@ -1274,7 +1276,7 @@ AllTransEndProc:
                                     ' If the engine fails on a note, the note gets the source
                                     ' language and font and is set italic, and processing of
                                     ' this paragraph stops.
-                                    ATFEC_Proc(WorkMyRange, FESel(ss), FENIndex(ss), False)
+                                    ATFEC_Proc(SelMyRange, FESel(ss), FENIndex(ss), False)
                                     Select Case FESel(ss)
                                         Case 1
                                             SelMyRange.Footnotes(FENIndex(ss)).Range.Font.Italic = -1
@@ -2483,9 +2485,9 @@ TransShapes_Canvas_GroupTB_Exit:
                     While ss < nParaCount
 
                         ss = ss + 1
-                        ' This counts inline shapes across the whole text range, not per
-                        ' paragraph.
-                        nShapeCount = .TextRange.InlineShapes.Count
+                        ' Only this paragraph's inline shapes are counted, and they decide
+                        ' whether it is split around its shapes.
+                        nShapeCount = .TextRange.Paragraphs(ss).Range.InlineShapes.Count
                         Dim BodyTxtHalf As Boolean = False
 
                         If nShapeCount >= 1 Then

@@ -367,11 +367,12 @@ L0:
         End Select
 
         ' A saved selection can exceed the current set. For example, 6 saved under a six-direction
-        ' set becomes invalid when only 2 directions remain, so it falls back to row 1. The
-        ' corrected value reaches the registry only if it is changed later through the dialog.
+        ' set becomes invalid when only 2 directions remain, so it falls back to row 1, and
+        ' regDataNew, which the jobs and the engine read, takes the same row.
         If nCJ_JCSel < 1 Or nCJ_JCSel > L_Select_Num Then
             nCJ_JCSel = 1
         End If
+        regDataNew.nCJJC_Sel = nCJ_JCSel
 
         ' The label must be read after the range check. Otherwise an index outside 1 to
         ' L_Select_Num would be used.
@@ -412,7 +413,7 @@ L0:
     Private Sub EnvSettingBTN_Click(ByVal sender As System.Object, ByVal e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles EnvSettingBTN.Click
         On Error GoTo L0
 
-        Dim EnvSetDlg = New COMJB7_EnvDialog
+        Dim EnvSetDlg = New COMJB7EnvDialog
         EnvSetDlg.ShowDialog()
         EnvSetDlg.Dispose()
 L0:

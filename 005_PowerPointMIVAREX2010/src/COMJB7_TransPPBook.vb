@@ -1019,7 +1019,6 @@ ErrTransAutoShape_SubAndTest:
 
         il = 1
         im = shapeObj.TextFrame2.TextRange.Characters().Count
-        MsgBox(im.ToString, , "TransAutoShape_Sub")
 
         If im > 0 Then
             Do While il <= im

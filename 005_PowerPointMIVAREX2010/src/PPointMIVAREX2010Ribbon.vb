@@ -554,11 +554,11 @@ Catch1:
         End Select
 
         ' Only the upper bound is checked. A saved row above the count, e.g. 7 after a switch to a
-        ' two-row case, falls back to row 1. regDataNew.nCJJC_Sel keeps 7 until the user picks
-        ' again.
+        ' two-row case, falls back to row 1, and regDataNew, which the jobs read, takes row 1 too.
         If nCJ_JCSel > L_Select_Num Then
             nCJ_JCSel = 1
         End If
+        regDataNew.nCJJC_Sel = nCJ_JCSel
 
         ' Shows the label of the active row. If Load stopped early, the designer label stays
         ' instead.
@@ -634,8 +634,8 @@ Catch1:
 
         On Error GoTo Catch1
 
-        Dim Dialog As COMJB7_EnvDialog
-        Dialog = New COMJB7_EnvDialog
+        Dim Dialog As COMJB7EnvDialog
+        Dialog = New COMJB7EnvDialog
         Dialog.ShowDialog()
 
 Catch1:

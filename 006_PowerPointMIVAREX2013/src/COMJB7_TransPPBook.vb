@@ -795,7 +795,6 @@ TransAutoShape_SmartArt_Sub_Exit:
 
         On Error GoTo Trans_Sub_Exit
         lpWord = shapeObj.TextFrame2.TextRange(-1, -1).Count
-        MsgBox(lpWord.ToString(), vbOKOnly, "TransAutoShape_Sub")
         If lpWord <= 0 Then Return True
         ' lpCount is the first character of the current segment. lpTimes ends on the LF that
         ' closes it, or one past lpWord when no LF is left.

@@ -72,7 +72,7 @@ namespace Microsoft.Office.Tools.PowerPoint { public interface ApplicationFactor
 
 namespace Microsoft.Office.Tools.Ribbon
 {
-    public enum RibbonControlIdType { Custom, Office }
+    public enum RibbonControlIdType { Custom, Office, Mso = Office }
 
     public class RibbonControlId
     {
