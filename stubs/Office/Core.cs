@@ -3,6 +3,8 @@
 // clipboard, the one clipboard the add-ins and the engine stand-in share.
 using System.Collections;
 using System.Collections.Generic;
+using System.Linq;
+using System.Xml.Linq;
 using System.Windows.Forms;
 
 namespace Microsoft.Office.Core
@@ -110,5 +112,26 @@ namespace Microsoft.Office.Core
         public SmartArtNode(string text) { Store = new TextStore(text); }
         public TextFrame2 TextFrame2 => new TextFrame2(Store);
         public SmartArtNodes Nodes { get; } = new SmartArtNodes();
+
+        /// <summary>A node and its children in the stand-ins' document files.</summary>
+        public static XElement ToXml(SmartArtNode n)
+        {
+            var x = new XElement("node", new XAttribute("text", n.Store.Text));
+            if (n.Store.FontName != null) x.SetAttributeValue("font", n.Store.FontName);
+            if (n.Store.FontNameFarEast != null) x.SetAttributeValue("fontFarEast", n.Store.FontNameFarEast);
+            if (n.Store.LanguageID != 0) x.SetAttributeValue("lang", n.Store.LanguageID);
+            x.Add(n.Nodes.List.Select(ToXml));
+            return x;
+        }
+
+        public static SmartArtNode FromXml(XElement x)
+        {
+            var n = new SmartArtNode((string)x.Attribute("text"));
+            n.Store.FontName = (string)x.Attribute("font");
+            n.Store.FontNameFarEast = (string)x.Attribute("fontFarEast");
+            n.Store.LanguageID = (int?)x.Attribute("lang") ?? 0;
+            n.Nodes.List.AddRange(x.Elements("node").Select(FromXml));
+            return n;
+        }
     }
 }

@@ -267,28 +267,8 @@ namespace Microsoft.Office.Interop.PowerPoint
                 if (Chart.HasTitle) x.Add(Chart.ChartTitle.ToXml());
                 x.Add(Chart.Shapes.List.Select(s => s.ToXml()));
             }
-            if (SmartArt != null) x.Add(SmartArt.Nodes.List.Select(NodeXml));
+            if (SmartArt != null) x.Add(SmartArt.Nodes.List.Select(SmartArtNode.ToXml));
             return x;
-        }
-
-        static XElement NodeXml(SmartArtNode n)
-        {
-            var x = new XElement("node", new XAttribute("text", n.Store.Text));
-            if (n.Store.FontName != null) x.SetAttributeValue("font", n.Store.FontName);
-            if (n.Store.FontNameFarEast != null) x.SetAttributeValue("fontFarEast", n.Store.FontNameFarEast);
-            if (n.Store.LanguageID != 0) x.SetAttributeValue("lang", n.Store.LanguageID);
-            x.Add(n.Nodes.List.Select(NodeXml));
-            return x;
-        }
-
-        static SmartArtNode Node(XElement x)
-        {
-            var n = new SmartArtNode((string)x.Attribute("text"));
-            n.Store.FontName = (string)x.Attribute("font");
-            n.Store.FontNameFarEast = (string)x.Attribute("fontFarEast");
-            n.Store.LanguageID = (int?)x.Attribute("lang") ?? 0;
-            n.Nodes.List.AddRange(x.Elements("node").Select(Node));
-            return n;
         }
 
         static readonly MsoShapeType[] NoText = { MsoShapeType.msoGroup, MsoShapeType.msoChart, MsoShapeType.msoTable, MsoShapeType.msoSmartArt,
@@ -319,7 +299,7 @@ namespace Microsoft.Office.Interop.PowerPoint
             if (s.Type == MsoShapeType.msoSmartArt)
             {
                 s.SmartArt = new SmartArt();
-                s.SmartArt.Nodes.List.AddRange(x.Elements("node").Select(Node));
+                s.SmartArt.Nodes.List.AddRange(x.Elements("node").Select(SmartArtNode.FromXml));
             }
             return s;
         }

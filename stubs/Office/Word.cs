@@ -922,20 +922,10 @@ namespace Microsoft.Office.Interop.Word
                     case "smartart":
                         sh.Type = WdInlineShapeType.wdInlineShapeSmartArt;
                         sh.SmartArt = new SmartArt();
-                        sh.SmartArt.Nodes.List.AddRange(e.Elements("node").Select(Node));
+                        sh.SmartArt.Nodes.List.AddRange(e.Elements("node").Select(SmartArtNode.FromXml));
                         break;
                 }
                 return sh;
-            }
-
-            static SmartArtNode Node(XElement x)
-            {
-                var n = new SmartArtNode((string)x.Attribute("text"));
-                n.Store.FontName = (string)x.Attribute("font");
-                n.Store.FontNameFarEast = (string)x.Attribute("fontFarEast");
-                n.Store.LanguageID = (int?)x.Attribute("lang") ?? 0;
-                n.Nodes.List.AddRange(x.Elements("node").Select(Node));
-                return n;
             }
 
             Shape Shape(XElement x)
@@ -1067,22 +1057,12 @@ namespace Microsoft.Office.Interop.Word
                         x.SetAttributeValue("fontFarEast", sh.Chart.ChartTitle.Store.FontNameFarEast);
                         return x;
                     }
-                    if (sh.Type == WdInlineShapeType.wdInlineShapeSmartArt) return new XElement("smartart", size, sh.SmartArt.Nodes.List.Select(Node));
+                    if (sh.Type == WdInlineShapeType.wdInlineShapeSmartArt) return new XElement("smartart", size, sh.SmartArt.Nodes.List.Select(SmartArtNode.ToXml));
                     return new XElement("picture", size);
                 }
                 if (c.C == '\v') return new XElement("br");
                 if (c.C < ' ' && c.C != '\t') return new XElement("c", new XAttribute("code", (int)c.C));
                 return null;
-            }
-
-            static XElement Node(SmartArtNode n)
-            {
-                var x = new XElement("node", new XAttribute("text", n.Store.Text));
-                if (n.Store.FontName != null) x.SetAttributeValue("font", n.Store.FontName);
-                if (n.Store.FontNameFarEast != null) x.SetAttributeValue("fontFarEast", n.Store.FontNameFarEast);
-                if (n.Store.LanguageID != 0) x.SetAttributeValue("lang", n.Store.LanguageID);
-                x.Add(n.Nodes.List.Select(Node));
-                return x;
             }
 
             XElement Shape(Shape sh)
