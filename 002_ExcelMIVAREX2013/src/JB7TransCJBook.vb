@@ -238,9 +238,8 @@ Module JB7TransCJBook
             dlg.Atoshimatu()
         End If
 
-        ' The completion message is shown only for interactive runs that were not cancelled, and
-        ' only while bDisplayCompleteMessage is set.
-        If bBatch = False AndAlso ResultNum <> -1 AndAlso regDataNew.bDisplayCompleteMessage Then
+        ' The completion message is shown only for interactive runs that were not cancelled.
+        If bBatch = False AndAlso ResultNum <> -1 Then
             oExcel.Application.WindowState = Excel.XlWindowState.xlNormal
             MsgBox("ブック翻訳が終了しました。", MsgBoxStyle.Information, "アドイン翻訳")
         End If

@@ -65,9 +65,7 @@ Module JB7TransCJSheet
                 bRet = TransAutoShape(oSheet)
                 If bRet Then bRet = TransTextEffect(oSheet)
                 If bRet Then bRet = TransHeaderFooter(oSheet)
-                If regDataNew.bDisplayCompleteMessage Then
-                    MsgBox(MSG_SHEETTRANSCOMPLETE, MsgBoxStyle.Information, MSG_OB_TITLE)
-                End If
+                MsgBox(MSG_SHEETTRANSCOMPLETE, MsgBoxStyle.Information, MSG_OB_TITLE)
             End If
         Else
             oSheet.Range("A1").Select()

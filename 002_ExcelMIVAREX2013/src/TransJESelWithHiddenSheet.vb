@@ -18,6 +18,7 @@ Partial Module JB7TransCJSel
         Dim oTmpSheet As Excel.Worksheet
         Dim oSelectRange As Excel.Range
         Dim oTmpRange As Excel.Range
+        Dim RetVal As Integer
 
         If Not CanTranslate() Then
             Return -1
@@ -40,10 +41,12 @@ Partial Module JB7TransCJSel
         oTmpRange = oTmpSheet.Range(oSelectRange.Address)
         oSelectRange.Copy(oTmpRange)
         oTmpRange.Select()
-        JESelTransOnly()
+        RetVal = JESelTransOnly()
 
-        '翻訳結果をクリップボードへ
-        oTmpRange.Copy()
+        '翻訳結果をクリップボードへ（翻訳できなかったときは置かない）
+        If RetVal = 0 Then
+            oTmpRange.Copy()
+        End If
 
         '元のシートと選択範囲に戻し、一時シートを削除する
         oTmpSheet.Visible = Excel.XlSheetVisibility.xlSheetHidden
@@ -53,7 +56,7 @@ Partial Module JB7TransCJSel
         oExcel.Application.DisplayAlerts = True
         oExcel.Application.ScreenUpdating = True
 
-        Return 0
+        Return RetVal
     End Function
 
 End Module

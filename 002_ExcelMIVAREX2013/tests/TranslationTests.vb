@@ -64,7 +64,6 @@ Public Class TranslationTests
     Public Sub BookInPlaceAsksFirst()
         Dim host = Start(BOOK)
         regDataNew.bCreateBook = False
-        regDataNew.bDisplayCompleteMessage = False
         Dim messages = WatchMessages()
         Answer(Of COMJB7_AssertDialog)(Sub(f) f.ButtonCancel.PerformClick())
         host.Click("ブック")
@@ -122,6 +121,24 @@ Public Class TranslationTests
     End Sub
 
     <Fact>
+    Public Sub BookAndSheetEndWithTheirMessagesWhenTheClipboardMessageIsOff()
+        Dim host = Start(BOOK)
+        host.Select("A1")
+        Answer(Of COMJB7_CompleteDialog)(Sub(f)
+                                             f.DontDisplayMessage.Checked = True
+                                             f.OK_Button.PerformClick()
+                                         End Sub)
+        host.Click("範囲")
+        Assert.False(regDataNew.bDisplayCompleteMessage)
+        Dim messages = WatchMessages()
+        host.Click("シート")
+        Assert.Equal({"シート翻訳が終了しました。"}, messages.ToArray())
+        host.Click("ブック")
+        Assert.Equal("ブック翻訳が終了しました。", messages.Last())
+        host.Close()
+    End Sub
+
+    <Fact>
     Public Sub RangeGoesToTheClipboardAndTheSheetStays()
         Dim host = Start(BOOK)
         host.Select("A1:B1")
@@ -157,11 +174,25 @@ Public Class TranslationTests
     <Fact>
     Public Sub RangeRefusesSeveralAreasAndMoreThan10000Cells()
         Dim host = Start(BOOK)
-        regDataNew.bDisplayCompleteMessage = False
+        Dim completed As Boolean
+        Answer(Of COMJB7_CompleteDialog)(Sub(f)
+                                             completed = True
+                                             f.OK_Button.PerformClick()
+                                         End Sub)
         Dim messages = WatchMessages()
         host.Select("A1,B1")
         host.Click("範囲")
         Assert.Equal({"複数の選択範囲に対して一度にクリップボード翻訳を行うことはできません。"}, messages.ToArray())
+
+        ' To the clipboard, an oversized range gives its message only: no completion dialog and no
+        ' untranslated copy on the clipboard.
+        Clipboard.SetText("before")
+        messages.Clear()
+        host.Select("A1:Z400")
+        host.Click("範囲")
+        Assert.Equal({"選択された範囲が大きすぎます。（最大10000セル）"}, messages.ToArray())
+        Assert.False(completed)
+        Assert.Equal("before", Clipboard.GetText())
 
         regDataNew.bSelToClipboard = False
         regDataNew.bDisplayAlert = False

@@ -56,6 +56,7 @@ Public Class RibbonTests
         regDataNew.nCJJC_Sel = 2
         regDataNew.bDisplayCompleteMessage = False
         regDataNew.bDisplayAlert = False
+        Dim messages = WatchMessages()
         Dim xl = CType(host.Application, Excel.Application)
 
         host.Select("A1")
@@ -70,6 +71,7 @@ Public Class RibbonTests
         host.Click("ブック")
         Assert.Equal(2, xl.Workbooks.Count)
         Assert.Equal("你好", xl.ActiveWorkbook.Worksheets("Sheet1").Range("A1").Value)
+        Assert.Equal({"シート翻訳が終了しました。", "ブック翻訳が終了しました。"}, messages.ToArray())
         host.Close()
     End Sub
 
