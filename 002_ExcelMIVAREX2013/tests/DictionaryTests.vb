@@ -99,6 +99,18 @@ Public Class DictionaryTests
     End Sub
 
     <Fact>
+    Public Sub BlankRowInTheBlockIsReportedAndNothingIsExported()
+        Dim host = Start("<sheet name=""Sheet1""><cell r=""A1"">稟議</cell><cell r=""B1"">签呈</cell><cell r=""A2"">会議</cell><cell r=""B2"">会议</cell>" &
+                         "<cell r=""A4"">資料</cell><cell r=""B4"">资料</cell></sheet>")
+        host.Select("A1:B4")
+        AnswerDialog()
+        host.Click("簡体字辞書に書き出し")
+        Assert.False(IO.File.Exists(IO.Path.Combine(Folder, "tm_sc.dic")))
+        Assert.Equal("指定された範囲に日本語も中国語も空白の行が存在します", CType(host.Application, Excel.Application).Workbooks(2).Worksheets(1).Range("A1").Value)
+        host.Close()
+    End Sub
+
+    <Fact>
     Public Sub SelectionWithoutValuesShowsTheErrorThatStoppedIt()
         Dim host = Start("<sheet name=""Sheet1""><cell r=""A1"">稟議</cell></sheet>")
         Dim messages = WatchMessages()

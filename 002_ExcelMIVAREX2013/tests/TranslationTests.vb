@@ -172,6 +172,18 @@ Public Class TranslationTests
     End Sub
 
     <Fact>
+    Public Sub RangeOfSeveralAreasIsOverwrittenWhole()
+        Dim host = Start("<workbook><sheet name=""Sheet1""><cell r=""E1"">こんにちは</cell><cell r=""C3"">会議</cell></sheet></workbook>")
+        regDataNew.bSelToClipboard = False
+        host.Select("E1,C3")
+        Answer(Of COMJB7_AssertDialog)(Sub(f) f.ButtonOK.PerformClick())
+        host.Click("範囲")
+        Assert.Equal("你好", Sheet(host, "Sheet1").Range("E1").Value)
+        Assert.Equal("会议", Sheet(host, "Sheet1").Range("C3").Value)
+        host.Close()
+    End Sub
+
+    <Fact>
     Public Sub RangeRefusesSeveralAreasAndMoreThan10000Cells()
         Dim host = Start(BOOK)
         Dim completed As Boolean

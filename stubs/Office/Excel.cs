@@ -303,7 +303,8 @@ namespace Microsoft.Office.Interop.Excel
         }
     }
 
-    /// <summary>A rectangle of a sheet's cells; viewed as cells, rows or columns.</summary>
+    /// <summary>A rectangle of a sheet's cells, viewed as cells, rows or columns; or several areas, which
+    /// are walked, counted and addressed whole while Row, Column, Rows, Columns and Cells answer for the first.</summary>
     public class Range : IEnumerable
     {
         internal const int CellsView = 0, RowsView = 1, ColumnsView = 2;
@@ -320,14 +321,14 @@ namespace Microsoft.Office.Interop.Excel
         public object Parent => sheet;
         public int Row => r1;
         public int Column => c1;
-        public int Count => (int)Math.Min(int.MaxValue, view == RowsView ? r2 - r1 + 1 : view == ColumnsView ? c2 - c1 + 1 : (long)(r2 - r1 + 1) * (c2 - c1 + 1));
+        public int Count => areas != null ? areas.Sum(a => a.Count) : (int)Math.Min(int.MaxValue, view == RowsView ? r2 - r1 + 1 : view == ColumnsView ? c2 - c1 + 1 : (long)(r2 - r1 + 1) * (c2 - c1 + 1));
         public Range Cells => new Range(sheet, r1, c1, r2, c2);
         public Range Rows => new Range(sheet, r1, c1, r2, c2, RowsView);
         public Range Columns => new Range(sheet, r1, c1, r2, c2, ColumnsView);
         public Range EntireRow => new Range(sheet, r1, 1, r2, Worksheet.MaxCol, RowsView);
         public Range EntireColumn => new Range(sheet, 1, c1, Worksheet.MaxRow, c2, ColumnsView);
         public Areas Areas => new Areas(areas ?? new List<Range> { this });
-        public string Address => "$" + ColName(c1) + "$" + r1 + (r1 == r2 && c1 == c2 ? "" : ":$" + ColName(c2) + "$" + r2);
+        public string Address => areas != null ? string.Join(",", areas.Select(a => a.Address)) : "$" + ColName(c1) + "$" + r1 + (r1 == r2 && c1 == c2 ? "" : ":$" + ColName(c2) + "$" + r2);
 
         /// <summary>Item(row, column) relative to the top-left cell; Item(n) the n-th cell, row or column; Item("A:B") an address.</summary>
         public Range this[object RowIndex, object ColumnIndex = null]
@@ -360,7 +361,7 @@ namespace Microsoft.Office.Interop.Excel
             for (int r = r1; r <= r2; r++) for (int c = c1; c <= c2; c++) yield return Cell(r, c);
         }
 
-        public IEnumerator GetEnumerator() => Each().GetEnumerator();
+        public IEnumerator GetEnumerator() => (areas ?? new List<Range> { this }).SelectMany(a => a.Each()).GetEnumerator();
 
         public object Value
         {
@@ -439,12 +440,26 @@ namespace Microsoft.Office.Interop.Excel
             }
         }
 
-        /// <summary>The constant cells of the range (their bounding rectangle); none is an error, as in Excel.</summary>
+        /// <summary>The constant cells of the range as areas: rows next to each other whose filled cells
+        /// cover the same columns give one area per run of columns; none is an error, as in Excel.</summary>
         public Range SpecialCells(XlCellType Type, object Value = null)
         {
-            var found = Each().Cast<Range>().Where(c => !IsEmpty(c.Value)).ToList();
-            if (found.Count == 0) throw new COMException("No cells were found.");
-            return new Range(sheet, found.Min(c => c.r1), found.Min(c => c.c1), found.Max(c => c.r1), found.Max(c => c.c1));
+            var rows = this.Cast<Range>().Where(c => !IsEmpty(c.Value)).GroupBy(c => c.r1)
+                .Select(g => new { Row = g.Key, Cols = g.Select(c => c.c1).Distinct().OrderBy(c => c).ToList() }).OrderBy(r => r.Row).ToList();
+            if (rows.Count == 0) throw new COMException("No cells were found.");
+            var found = new List<Range>();
+            for (int i = 0, j; i < rows.Count; i = j)
+            {
+                for (j = i + 1; j < rows.Count && rows[j].Row == rows[j - 1].Row + 1 && rows[j].Cols.SequenceEqual(rows[i].Cols); j++) { }
+                var cols = rows[i].Cols;
+                for (int k = 0, m; k < cols.Count; k = m)
+                {
+                    for (m = k + 1; m < cols.Count && cols[m] == cols[m - 1] + 1; m++) { }
+                    found.Add(new Range(sheet, rows[i].Row, cols[k], rows[j - 1].Row, cols[m - 1]));
+                }
+            }
+            var first = found[0];
+            return found.Count == 1 ? first : new Range(sheet, first.r1, first.c1, first.r2, first.c2) { areas = found };
         }
 
         /// <summary>The block of filled cells around this cell, up to the first empty row and column on each side.</summary>
