@@ -1865,7 +1865,7 @@ SelLangTrans_Exit:
 
             Dim pattern As String = "*" & strExitName
 
-            temp = strPath & "\" & strName
+            temp = System.IO.Path.Combine(strPath, strName)
             ss = -1
 
             For Each foundFile As String In My.Computer.FileSystem.GetFiles(strPath, FileIO.SearchOption.SearchTopLevelOnly, pattern)

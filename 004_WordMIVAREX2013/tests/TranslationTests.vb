@@ -84,6 +84,21 @@ Public Class TranslationTests
     End Sub
 
     <Fact>
+    Public Sub SecondCopyTakesTheNextFreeNumber()
+        Dim host = Start("<document><p>会議</p></document>")
+        Dim source = Doc(host)
+        Dim messages = WatchMessages()
+        host.Click("全文")
+        Dim first = Doc(host).FullName
+        Dim written = IO.File.GetLastWriteTimeUtc(first)
+        source.Activate()
+        host.Click("全文")
+        Assert.Equal(source.Name.Replace(".xml", "_JCS2.xml"), Doc(host).Name)
+        Assert.Equal(written, IO.File.GetLastWriteTimeUtc(first))
+        host.Close()
+    End Sub
+
+    <Fact>
     Public Sub WholeDocumentInPlaceAsksFirst()
         Dim host = Start("<document><p>会議</p></document>")
         regDataNew.bCreateBook = False
