@@ -17,27 +17,27 @@ namespace ExcelJSVR2007 {
         public const byte ABM_GETTASKBARPOS = 5;
 
         /// <summary>
-        /// These structs use 64-bit fields, so their layout follows the declarations as shown here.
+        /// These structs follow the Windows layout: 32-bit fields, with pointer-sized handles.
         /// </summary>
         public struct APPBARDATA {
-            public long cbSize;
-            public long hWnd;
-            public long uCallbackMessage;
-            public long uEdge;
+            public int cbSize;
+            public IntPtr hWnd;
+            public int uCallbackMessage;
+            public int uEdge;
             public RECT rc;
-            public long LParam;
+            public IntPtr LParam;
         }
 
         public struct POINTAPI {
-            public long x;
-            public long y;
+            public int x;
+            public int y;
         }
 
         public struct RECT {
-            public long Left;
-            public long Top;
-            public long Right;
-            public long Bottom;
+            public int Left;
+            public int Top;
+            public int Right;
+            public int Bottom;
         }
 
         [DllImport("JB7Trans", EntryPoint = "JSWordGetImageToClip", ExactSpelling = true, CharSet = CharSet.Ansi, SetLastError = true)]
@@ -54,7 +54,7 @@ namespace ExcelJSVR2007 {
         public static extern int JSWordClipTransClip([MarshalAs(UnmanagedType.VBByRefStr)] ref string pszFn, int bmRet, int nComm);
         [DllImport("JB7Trans", EntryPoint = "JSWordStart", ExactSpelling = true, CharSet = CharSet.Ansi, SetLastError = true)]
         public static extern int JSWordStart();
-        [DllImport("JB7Trans ", EntryPoint = "JSWordAppInitial", ExactSpelling = true, CharSet = CharSet.Ansi, SetLastError = true)]
+        [DllImport("JB7Trans", EntryPoint = "JSWordAppInitial", ExactSpelling = true, CharSet = CharSet.Ansi, SetLastError = true)]
         public static extern int JSWordAppInitial([MarshalAs(UnmanagedType.VBByRefStr)] ref string pszFn, int nArg);
         [DllImport("JB7Trans", EntryPoint = "JSWordTransCfg", ExactSpelling = true, CharSet = CharSet.Ansi, SetLastError = true)]
         public static extern int JSWordTransCfg([MarshalAs(UnmanagedType.VBByRefStr)] ref string pszFn, int nArg);
@@ -65,11 +65,11 @@ namespace ExcelJSVR2007 {
 
 
         [DllImport("user32", EntryPoint = "GetSystemMetrics", ExactSpelling = true, CharSet = CharSet.Ansi, SetLastError = true)]
-        public static extern long GetSystemMetrics(long nIndex);
+        public static extern int GetSystemMetrics(int nIndex);
         [DllImport("shell32.dll", EntryPoint = "SHAppBarMessage", ExactSpelling = true, CharSet = CharSet.Ansi, SetLastError = true)]
-        public static extern long SHAppBarMessage(long dwMessage, APPBARDATA pData);
+        public static extern IntPtr SHAppBarMessage(int dwMessage, ref APPBARDATA pData);
         [DllImport("user32", EntryPoint = "GetCursorPos", ExactSpelling = true, CharSet = CharSet.Ansi, SetLastError = true)]
-        public static extern long GetCursorPos(POINTAPI lpPoint);
+        public static extern int GetCursorPos(ref POINTAPI lpPoint);
 
         public const short MAX_PATH = 260;
 
@@ -226,8 +226,8 @@ namespace ExcelJSVR2007 {
                 if (w_HKey == HKEY_CURRENT_USER) {
                     objRegistry = Registry.CurrentUser.OpenSubKey(strRegentry, false);
                     if (objRegistry != null) {
-                        lReadData = System.Convert.ToInt64(objRegistry.GetValue(strKey));
-                        objRegistry.Close();
+                        try { lReadData = System.Convert.ToInt64(objRegistry.GetValue(strKey)); }
+                        finally { objRegistry.Close(); }
                         bResult = true;
                     } else {
                         bResult = false;
@@ -235,8 +235,8 @@ namespace ExcelJSVR2007 {
                 } else {
                     objRegistry = Registry.LocalMachine.OpenSubKey(strRegentry, false);
                     if (objRegistry != null) {
-                        lReadData = System.Convert.ToInt64(objRegistry.GetValue(strKey));
-                        objRegistry.Close();
+                        try { lReadData = System.Convert.ToInt64(objRegistry.GetValue(strKey)); }
+                        finally { objRegistry.Close(); }
                         bResult = true;
                     } else {
                         bResult = false;
@@ -462,8 +462,8 @@ namespace ExcelJSVR2007 {
 
         /// <summary>
         /// This first translates shapes placed inside the chart, recursing into groups and nested
-        /// charts, and then translates the chart title. Only failures from direct text shapes stop
-        /// the walk. Results from nested groups and charts are not checked.
+        /// charts, and then translates the chart title. A failure from a text shape, nested group or
+        /// nested chart stops the walk and returns false.
         /// </summary>
         public static bool TransAutoShape_Chart(Excel.Shape shapeObj)
         {
@@ -475,12 +475,14 @@ namespace ExcelJSVR2007 {
                 if (TxtObj.Type == MsoShapeType.msoGroup)
                 {
                     // グループ化の翻訳
-                    TransAutoShape_Group(TxtObj);
+                    if (!TransAutoShape_Group(TxtObj))
+                        return false;
                 }
                 else if (TxtObj.Type == MsoShapeType.msoChart)
                 {
                     // チャートオブジェクトの翻訳
-                    TransAutoShape_Chart(TxtObj);
+                    if (!TransAutoShape_Chart(TxtObj))
+                        return false;
                 }
                 else if (TxtObj.Type == MsoShapeType.msoTextBox | TxtObj.Type == MsoShapeType.msoAutoShape | TxtObj.Type == MsoShapeType.msoCallout)
                 {
@@ -599,9 +601,8 @@ namespace ExcelJSVR2007 {
         }
 
         /// <summary>
-        /// This walks a group's items in order, recursing into subgroups and charts. Only a failure
-        /// from a text box, auto shape or callout makes it return false. Failures inside subgroups
-        /// or charts are not passed up.
+        /// This walks a group's items in order, recursing into subgroups and charts. A failure from a
+        /// text box, auto shape or callout, or inside a subgroup or chart, makes it return false.
         /// </summary>
         public static bool TransAutoShape_Group(Excel.Shape shapeObj)
         {
@@ -614,12 +615,14 @@ namespace ExcelJSVR2007 {
                 if (shpObj.Type == MsoShapeType.msoGroup)
                 {
                     // グループ化の翻訳
-                    TransAutoShape_Group(shpObj);
+                    if (!TransAutoShape_Group(shpObj))
+                        return false;
                 }
                 else if (shpObj.Type == MsoShapeType.msoChart)
                 {
                     // チャートオブジェクトの翻訳
-                    TransAutoShape_Chart(shpObj);
+                    if (!TransAutoShape_Chart(shpObj))
+                        return false;
                 }
                 else if (shpObj.Type == MsoShapeType.msoTextBox | shpObj.Type == MsoShapeType.msoAutoShape | shpObj.Type == MsoShapeType.msoCallout)
                 {

@@ -10,7 +10,7 @@ Partial Module COMJB7_Lib
     Public Declare Function JSGetTransResult Lib "JB7Trans" (ByVal bmRet As Integer) As Object
     Public Declare Function JSWordClipTransClip Lib "JB7Trans" (ByVal pszFn As String, ByVal bmRet As Integer, ByVal nComm As Integer) As Integer
     Public Declare Function JSWordStart Lib "JB7Trans" () As Integer
-    Public Declare Function JSWordAppInitial Lib "JB7Trans " (ByVal pszFn As String, ByVal nArg As Integer) As Integer
+    Public Declare Function JSWordAppInitial Lib "JB7Trans" (ByVal pszFn As String, ByVal nArg As Integer) As Integer
     Public Declare Function JSWordTransCfg Lib "JB7Trans" (ByVal pszFn As String, ByVal nArg As Integer) As Integer
     Public Declare Function JSWordEnd Lib "JB7Trans" () As Integer
     Public Declare Function JSWordKjdllState Lib "JB7Trans" (ByVal pszFn As String, ByVal pszMode As String, ByVal pszKind As String, ByVal nArg As Integer) As Integer

@@ -9,7 +9,7 @@ Partial Module COMJB7_Lib
     Public Declare Function JSWordClose Lib "JB7Trans" (ByVal pszFn As String) As Integer
     Public Declare Function JSWordClipTransClip Lib "JB7Trans" (ByVal pszFn As String, ByVal bmRet As Integer, ByVal nComm As Integer) As Integer
     Public Declare Function JSWordStart Lib "JB7Trans" () As Integer
-    Public Declare Function JSWordAppInitial Lib "JB7Trans " (ByVal pszFn As String, ByVal nArg As Integer) As Integer
+    Public Declare Function JSWordAppInitial Lib "JB7Trans" (ByVal pszFn As String, ByVal nArg As Integer) As Integer
     Public Declare Function JSWordTransCfg Lib "JB7Trans" (ByVal pszFn As String, ByVal nArg As Integer) As Integer
     Public Declare Function JSWordEnd Lib "JB7Trans" () As Integer
     Public Declare Function JSWordKjdllState Lib "JB7Trans" (ByVal pszFn As String, ByVal pszMode As String, ByVal pszKind As String, ByVal nArg As Integer) As Integer
