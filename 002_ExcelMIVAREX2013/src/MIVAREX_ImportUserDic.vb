@@ -62,16 +62,19 @@ Module MIVAREX_ImportUserDic
                     ' RCnt counts every entry, including rejected ones, so a rejected entry leaves
                     ' its row empty instead of shifting the rows below it.
                     For RCnt = 1 To WillImportCnt
+                        ' Each sheet holds 65536 rows. For example, entry 65536 goes to row 65536,
+                        ' and entry 65537 goes to row 1 of the next sheet.
+                        RowIndex = (RCnt - 1) Mod 65536 + 1
+                        ' A call that raises an error leaves -1, so the entry is not written again.
+                        RC = -1
                         RC = .ImportUserDic(Alphabet, Reading, Kanji, Keyword, WillImp_Alpabet)
                         If RC < 0 Then
                             If RC = -99999 Then
                                 Exit For
                             End If
-                            Continue For
+                            ' A rejected entry 65536 still moves on to the next sheet.
+                            GoTo NextSheet
                         End If
-                        ' Each sheet holds 65536 rows. For example, entry 65536 goes to row 65536,
-                        ' and entry 65537 goes to row 1 of the next sheet.
-                        RowIndex = (RCnt - 1) Mod 65536 + 1
                         ' アルファベット列
                         wkWorksheet.Cells(RowIndex, AlphabetColmun).Value = Alphabet
                         wkWorksheet.Cells(RowIndex, AlphabetColmun).Font.Name = ExcelMIVAREX_2013.COMJB7_Lib.regDataNew.szSJISFont
@@ -92,6 +95,7 @@ Module MIVAREX_ImportUserDic
                         wkWorksheet.Cells(RowIndex, NewColumn).Font.Name = ExcelMIVAREX_2013.COMJB7_Lib.regDataNew.szSJISFont
                         ExcelMIVAREX_2013.COMJB7_Lib.oExcel.ActiveCell.Font.Name = ExcelMIVAREX_2013.COMJB7_Lib.regDataNew.szSJISFont
                         ' 備考列は出力しない
+NextSheet:
                         ' 最大行数を超える場合
                         If RowIndex = 65536 Then
                             ' 自動幅あわせ
@@ -116,7 +120,7 @@ ErrorExit:
         ' Cleanup runs both on normal completion and after an error. Only ExitDicProcess is needed
         ' here because no clipboard was used.
         On Error GoTo ErrorExit
-        UDLIP1.ExitDicProcess()
+        If Not UDLIP1 Is Nothing Then UDLIP1.ExitDicProcess()
         UDLIP1 = Nothing
     End Sub
 
