@@ -47,6 +47,8 @@ Module MIVAREX_ImportTMDic
                     ' The loop ends on any nonzero RC. -99999 and other negative codes both reach
                     ' the AutoFit below, and a positive code ends the loop after the current row.
                     Do While (RC = 0)
+                        ' A call that raises an error leaves -1, so no stale clipboard is pasted.
+                        RC = -1
                         RC = .GetTMStrFC(0, TMCount)
                         If RC < 0 Then
                             If RC = -99999 Then
@@ -61,6 +63,7 @@ Module MIVAREX_ImportTMDic
                         ' GetTMStrFC call must come right before its paste.
                         wkWorksheet.Cells(RCnt, 1).PasteSpecial()
                         ' 訳文
+                        RC = -1
                         RC = .GetTMStrFC(1, TMCount)
                         If RC < 0 Then
                             If RC = -99999 Then
@@ -105,8 +108,10 @@ ErrorExit:
         ' Cleanup runs both on normal completion and after an error, clearing the clipboard and
         ' closing the engine.
         On Error GoTo ErrorExit
-        TMIP1.ClipboardErase()
-        TMIP1.ExitDicProcess()
+        If Not TMIP1 Is Nothing Then
+            TMIP1.ClipboardErase()
+            TMIP1.ExitDicProcess()
+        End If
         TMIP1 = Nothing
     End Sub
 End Module
