@@ -140,7 +140,7 @@ Partial Module MIVAREX_ExportTMDic
 
 ExitSub:
         ' Reached both at the normal end and from any error after On Error GoTo ExitSub.
-        Call Dic.ExitDicProcess()
+        If Not Dic Is Nothing Then Call Dic.ExitDicProcess()
         Dic = Nothing
     End Sub
 End Module

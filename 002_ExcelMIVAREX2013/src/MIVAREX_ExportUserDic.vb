@@ -63,7 +63,11 @@ Module MIVAREX_ExportUserDic
                 Else
                     If prow = 65536 Then 'Excel最後の行まで検査が済んだら
                         idx = idx + 1
-                        If idx > WsSheet Then Exit Do
+                        If idx > WsSheet Then
+                            ' The filled row 65536 of the last sheet is counted too.
+                            n = n + 1
+                            Exit Do
+                        End If
                         ws = oExcel.ActiveWorkbook.Sheets(idx) '次のシートへ
                         ws.Activate() '有効にする
                     End If
@@ -106,21 +110,19 @@ Module MIVAREX_ExportUserDic
 
                     'ｸｴﾘｰとｸﾘｯﾌﾟﾎﾞｰﾄﾞ処理
                     pcol = dic.ExportUserDic(yomi2, tango2, yomi, tango)
-                    If pcol >= 0 Then
-                        ' The sheet only advances when the export of row 65536 succeeded.
-                        If prow = 65536 Then 'Excelの行をすべて調べたら次ぎのｼｰトへ移る。
-                            idx = idx + 1
-                            If idx > WsSheet Then Exit For
-                            ws = oExcel.ActiveWorkbook.Sheets(idx) '次のシートへ
-                            ws.Activate() '有効にする
-                        End If
+                    ' The sheet advances after row 65536 whether or not its export succeeded.
+                    If prow = 65536 Then 'Excelの行をすべて調べたら次ぎのｼｰトへ移る。
+                        idx = idx + 1
+                        If idx > WsSheet Then Exit For
+                        ws = oExcel.ActiveWorkbook.Sheets(idx) '次のシートへ
+                        ws.Activate() '有効にする
                     End If
                 Next n
             End If
         End If
 ExitSub:
         ' Ends the dictionary process both after the last row and after any error.
-        Call dic.ExitDicProcess()
+        If Not dic Is Nothing Then Call dic.ExitDicProcess()
         dic = Nothing
         Exit Sub
     End Sub
@@ -179,7 +181,11 @@ ExitSub:
                 Else
                     If prow = 65536 Then 'Excel最後の行まで検査が済んだら
                         idx = idx + 1
-                        If idx > WsSheet Then Exit Do
+                        If idx > WsSheet Then
+                            ' The filled row 65536 of the last sheet is counted too.
+                            n = n + 1
+                            Exit Do
+                        End If
                         ws = oExcel.ActiveWorkbook.Sheets(idx) '次のシートへ
                         ws.Activate() '有効にする
                     End If
@@ -215,20 +221,18 @@ ExitSub:
 
                     'ｸｴﾘｰとｸﾘｯﾌﾟﾎﾞｰﾄﾞ処理
                     pcol = dic.ExportUserDic(yomi, bunrui, tango, hinshi)
-                    If pcol >= 0 Then
-                        If prow = 65536 Then 'Excelの行をすべて調べたら次ぎのｼｰトへ移る。
-                            idx = idx + 1
-                            If idx > WsSheet Then Exit For
-                            ws = oExcel.ActiveWorkbook.Sheets(idx) '次のシートへ
-                            ws.Activate() '有効にする
-                        End If
+                    If prow = 65536 Then 'Excelの行をすべて調べたら次ぎのｼｰトへ移る。
+                        idx = idx + 1
+                        If idx > WsSheet Then Exit For
+                        ws = oExcel.ActiveWorkbook.Sheets(idx) '次のシートへ
+                        ws.Activate() '有効にする
                     End If
                 Next n
             End If
         End If
 ExitSub:
         ' As in Handler_4, the process is ended on every exit path.
-        Call dic.ExitDicProcess()
+        If Not dic Is Nothing Then Call dic.ExitDicProcess()
         dic = Nothing
         Exit Sub
     End Sub
