@@ -146,9 +146,9 @@ Partial Module MIVAREX_ExportTMDic
             Next lExpRw
         End If
 
-' Reached both at the normal end and through On Error GoTo.
+' Reached both at the normal end and through On Error GoTo, also before oOtherApp is created.
 ExitDicProc:
-        oOtherApp.ExitDicProcess()
+        If Not oOtherApp Is Nothing Then oOtherApp.ExitDicProcess()
 
         oOtherApp = Nothing
 

@@ -83,9 +83,9 @@ Module MIVAREX_ExportUserDic
             End If
         End If
 ' Normal completion also falls through to this label, so the engine process is closed on both
-' paths.
+' paths; v is still Nothing when the error came before the server was created.
 Err:
-        v.ExitDicProcess()
+        If Not v Is Nothing Then v.ExitDicProcess()
         v = Nothing
     End Sub
 
@@ -166,7 +166,7 @@ Err:
             End If
         End If
 Err:
-        v.ExitDicProcess()
+        If Not v Is Nothing Then v.ExitDicProcess()
         v = Nothing
     End Sub
 

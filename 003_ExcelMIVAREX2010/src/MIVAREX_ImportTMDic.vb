@@ -74,10 +74,13 @@ Module MIVAREX_ImportTMDic
                 sheet.Columns.EntireColumn("A:B").AutoFit()
             End If
         End If
-' Reached on both an error and a normal finish.
+' Reached on both an error and a normal finish; v is still Nothing when the server could not be
+' created.
 Err:
-        v.ClipboardErase()
-        v.ExitDicProcess()
+        If Not v Is Nothing Then
+            v.ClipboardErase()
+            v.ExitDicProcess()
+        End If
         v = Nothing
     End Sub
 End Module
