@@ -24,11 +24,13 @@ Module MIVAREX_ImportTMDic
                 iSheetRef = 1
                 j = 0
                 ' From here on, errors no longer jump to Err. A failing step is skipped and the
-                ' loop continues.
+                ' loop continues, except a fetch: j is set to -1 first, so a fetch that raises ends
+                ' the loop.
                 On Error Resume Next
                 ' The loop repeats only while the last call returned 0. Any other result ends it,
                 ' not just -99999.
                 Do While j = 0
+                    j = -1
                     j = v.GetTMStrFC(0, iSheetCurr)
                     If (j < 0) Then
                         If (j = -99999) Then
@@ -39,6 +41,7 @@ Module MIVAREX_ImportTMDic
                         ' Each string reaches its cell by pasting the clipboard, which is why the
                         ' clipboard is erased at the end.
                         sheet.Cells(iSheetRef, 1).PasteSpecial()
+                        j = -1
                         j = v.GetTMStrFC(1, iSheetCurr)
                         If (j < 0) Then
                             If (j = -99999) Then
