@@ -70,14 +70,12 @@ Module MIVAREX_ExportUserDic
                     ValSubHinshi = sheet.Cells(Line2, j2).Value
                     If (ValYomiFile = "" And ValYomiDisplayFile = "" And ValHinshi = "" And ValSubHinshi = "") Then Exit For
                     hde = v.ExportUserDic(ValYomiFile, ValYomiDisplayFile, ValHinshi, ValSubHinshi)
-                    If hde >= 0 Then
-                        ' The sheet advances only after row 65,536 has been exported successfully.
-                        If Line2 = 65536 Then
-                            iSheet = iSheet + 1
-                            If iSheet > Line1 Then Exit For
-                            sheet = oExcel.ActiveWorkbook.Sheets(iSheet)
-                            CType(sheet, Excel._Worksheet).Activate()
-                        End If
+                    ' The sheet advances after row 65,536, whether or not the engine accepted it.
+                    If Line2 = 65536 Then
+                        iSheet = iSheet + 1
+                        If iSheet > Line1 Then Exit For
+                        sheet = oExcel.ActiveWorkbook.Sheets(iSheet)
+                        CType(sheet, Excel._Worksheet).Activate()
                     End If
                 Next j
             End If
@@ -154,13 +152,11 @@ Err:
                     ' The argument order differs from Handler_4: the fixed ValHinshi goes second
                     ' and the column value ValYomiDisplayFile goes third.
                     hde = v.ExportUserDic(ValYomiFile, ValHinshi, ValYomiDisplayFile, ValSubHinshi)
-                    If hde >= 0 Then
-                        If Line2 = 65536 Then
-                            iSheet = iSheet + 1
-                            If iSheet > Line1 Then Exit For
-                            sheet = oExcel.ActiveWorkbook.Sheets(iSheet)
-                            CType(sheet, Excel._Worksheet).Activate()
-                        End If
+                    If Line2 = 65536 Then
+                        iSheet = iSheet + 1
+                        If iSheet > Line1 Then Exit For
+                        sheet = oExcel.ActiveWorkbook.Sheets(iSheet)
+                        CType(sheet, Excel._Worksheet).Activate()
                     End If
                 Next j
             End If
