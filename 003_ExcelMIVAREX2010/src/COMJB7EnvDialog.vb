@@ -175,6 +175,8 @@ Public Class COMJB7EnvDialog
         ' instead of a single one.
         logFont.lfCharSet = DEFAULT_CHARSET
         logFont.lfFaceName = FontName
+        ' A family that no callback reports covers no language, not the previous family's.
+        nLangChk = 0
 
         Try
             ' GetDC with a zero window handle returns the screen DC. ReleaseDC below must be given
@@ -527,7 +529,7 @@ Public Class COMJB7EnvDialog
         Next ofont
 
         ' フォント選択禁止
-        If FontListBox1.Items.Count > 1 Then
+        If FontListBox1.Items.Count > 0 Then
             ' An empty stored name picks the first installed candidate and stores it.
             If CStr(regDataNew.szSJISFont) = "" Then
                 FontListBox1.SelectedIndex = 0
@@ -557,8 +559,8 @@ Public Class COMJB7EnvDialog
                 End If
             End If
         Else
-            ' This branch is reached with zero or one candidate. The group is greyed out, not
-            ' hidden, and no entry is selected.
+            ' This branch is reached with no candidate. The group is greyed out, not hidden, and
+            ' no entry is selected.
             GroupBox4.Enabled = False
             FontListBox1.Enabled = False
         End If
@@ -566,7 +568,7 @@ Public Class COMJB7EnvDialog
         ' フォント選択禁止
         If ((UseLanguage = 2) Or (UseLanguage = 3) Or (UseLanguage = 6) Or (UseLanguage = 7) Or (UseLanguage = 10) Or (UseLanguage = 11) Or (UseLanguage = 14) Or (UseLanguage = 15) Or (UseLanguage = 16) Or (UseLanguage = 17)) Then ' フォント選択禁止
             GroupBox6.Enabled = True
-            If FontListBox2.Items.Count > 1 Then
+            If FontListBox2.Items.Count > 0 Then
                 If CStr(regDataNew.szGBFont) = "" Then
                     FontListBox2.SelectedIndex = 0
                     regDataNew.szGBFont = FontListBox2.Text
@@ -605,7 +607,7 @@ Public Class COMJB7EnvDialog
         ' フォント選択禁止
         If ((UseLanguage = 4) Or (UseLanguage = 5) Or (UseLanguage = 6) Or (UseLanguage = 7) Or (UseLanguage = 12) Or (UseLanguage = 13) Or (UseLanguage = 14) Or (UseLanguage = 15)) Then ' フォント選択禁止
             GroupBox7.Enabled = True
-            If FontListBox3.Items.Count > 1 Then
+            If FontListBox3.Items.Count > 0 Then
                 If CStr(regDataNew.szBIG5Font) = "" Then
                     FontListBox3.SelectedIndex = 0
                     regDataNew.szBIG5Font = FontListBox3.Text
@@ -641,7 +643,7 @@ Public Class COMJB7EnvDialog
         ' フォント選択禁止
         If ((UseLanguage = 8) Or (UseLanguage = 9) Or (UseLanguage = 10) Or (UseLanguage = 11) Or (UseLanguage = 12) Or (UseLanguage = 13) Or (UseLanguage = 14) Or (UseLanguage = 15) Or (UseLanguage = 16) Or (UseLanguage = 17)) Then ' フォント選択禁止
             GroupBox8.Enabled = True
-            If FontListBox4.Items.Count > 1 Then
+            If FontListBox4.Items.Count > 0 Then
                 If CStr(regDataNew.szKoreanFont) = "" Then
                     FontListBox4.SelectedIndex = 0
                     regDataNew.szKoreanFont = FontListBox4.Text
@@ -676,7 +678,7 @@ Public Class COMJB7EnvDialog
 
         If ((UseLanguage = 1) Or (UseLanguage = 3) Or (UseLanguage = 5) Or (UseLanguage = 7) Or (UseLanguage = 9) Or (UseLanguage = 11) Or (UseLanguage = 13) Or (UseLanguage = 15) Or (UseLanguage = 17)) Then ' フォント選択禁止
             GroupBox5.Enabled = True
-            If FontListBox5.Items.Count > 1 Then
+            If FontListBox5.Items.Count > 0 Then
                 If CStr(regDataNew.szEnglishFont) = "" Then
                     FontListBox5.SelectedIndex = 0
                     regDataNew.szEnglishFont = FontListBox5.Text
