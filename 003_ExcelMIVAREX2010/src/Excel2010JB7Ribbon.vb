@@ -604,6 +604,7 @@ EndSub:
             regDataNew.nCJJC_Sel = nCJ_JCSel
             TransMethodBtn.Label = L_Select_Str(nCJ_JCSel)
         End If
+        frm.Dispose()
 EndSub:
     End Sub
 
@@ -612,6 +613,7 @@ EndSub:
         Dim frmCJEnv As COMJB7EnvDialog
         frmCJEnv = New COMJB7EnvDialog
         frmCJEnv.ShowDialog()
+        frmCJEnv.Dispose()
 EndSub:
     End Sub
 
