@@ -70,22 +70,20 @@ Module MIVAREX_ExportUserDic
                     ValSubHinshi = sheet.Cells(Line2, j2).Value
                     If (ValYomiFile = "" And ValYomiDisplayFile = "" And ValHinshi = "" And ValSubHinshi = "") Then Exit For
                     hde = v.ExportUserDic(ValYomiFile, ValYomiDisplayFile, ValHinshi, ValSubHinshi)
-                    If hde >= 0 Then
-                        ' The sheet advances only after row 65,536 has been exported successfully.
-                        If Line2 = 65536 Then
-                            iSheet = iSheet + 1
-                            If iSheet > Line1 Then Exit For
-                            sheet = oExcel.ActiveWorkbook.Sheets(iSheet)
-                            CType(sheet, Excel._Worksheet).Activate()
-                        End If
+                    ' The sheet advances after row 65,536, whether or not the engine accepted it.
+                    If Line2 = 65536 Then
+                        iSheet = iSheet + 1
+                        If iSheet > Line1 Then Exit For
+                        sheet = oExcel.ActiveWorkbook.Sheets(iSheet)
+                        CType(sheet, Excel._Worksheet).Activate()
                     End If
                 Next j
             End If
         End If
 ' Normal completion also falls through to this label, so the engine process is closed on both
-' paths.
+' paths; v is still Nothing when the error came before the server was created.
 Err:
-        v.ExitDicProcess()
+        If Not v Is Nothing Then v.ExitDicProcess()
         v = Nothing
     End Sub
 
@@ -154,19 +152,17 @@ Err:
                     ' The argument order differs from Handler_4: the fixed ValHinshi goes second
                     ' and the column value ValYomiDisplayFile goes third.
                     hde = v.ExportUserDic(ValYomiFile, ValHinshi, ValYomiDisplayFile, ValSubHinshi)
-                    If hde >= 0 Then
-                        If Line2 = 65536 Then
-                            iSheet = iSheet + 1
-                            If iSheet > Line1 Then Exit For
-                            sheet = oExcel.ActiveWorkbook.Sheets(iSheet)
-                            CType(sheet, Excel._Worksheet).Activate()
-                        End If
+                    If Line2 = 65536 Then
+                        iSheet = iSheet + 1
+                        If iSheet > Line1 Then Exit For
+                        sheet = oExcel.ActiveWorkbook.Sheets(iSheet)
+                        CType(sheet, Excel._Worksheet).Activate()
                     End If
                 Next j
             End If
         End If
 Err:
-        v.ExitDicProcess()
+        If Not v Is Nothing Then v.ExitDicProcess()
         v = Nothing
     End Sub
 
