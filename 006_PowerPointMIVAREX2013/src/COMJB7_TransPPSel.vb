@@ -39,6 +39,8 @@ Public Function JSVRSelTrans() As Long
         If regDataNew.bDisplayAlert = True Then
             Call AssertDialog.ShowDialog()
             If gbCanceled = True Then
+                lRes = JSWordClose(L_Select(regDataNew.nCJJC_Sel))
+                lRes = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
                 JSVRSelTrans = -1
                 Exit Function
             End If
@@ -182,18 +184,27 @@ Public Function RGItemCall(ByVal s As PowerPoint.Shape) As Boolean
             ElseIf s.GroupItems(nGic).HasTextFrame Then
                 If s.GroupItems(nGic).TextFrame.HasText Then
                     With s.GroupItems(nGic).TextFrame.TextRange
-                        nTFPC = .Paragraphs(-1, -1).Count
-                        For lParaIndex = 1 To nTFPC
-                            lRes = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
-                            .Paragraphs(lParaIndex).Copy()
-                            'call the kernel
-                            lRet = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
-                            If lRet > 0 Then
-                                .Paragraphs(lParaIndex).Paste()
-                                'clear clipboard
-                                My.Computer.Clipboard.Clear()
-                            End If
-                        Next
+                        ' In clipboard mode the whole text is translated onto the clipboard and the
+                        ' frame is left as it is.
+                        If regDataNew.bSelToClipboard = True Then
+                            .Copy()
+                            bClipHasData = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
+                        Else
+                            nTFPC = .Paragraphs(-1, -1).Count
+                            ' Last to first, so a translation that changes the paragraph count never
+                            ' shifts the indexes still to be done.
+                            For lParaIndex = nTFPC To 1 Step -1
+                                lRes = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
+                                .Paragraphs(lParaIndex).Copy()
+                                'call the kernel
+                                lRet = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
+                                If lRet > 0 Then
+                                    .Paragraphs(lParaIndex).Paste()
+                                    'clear clipboard
+                                    My.Computer.Clipboard.Clear()
+                                End If
+                            Next
+                        End If
                     End With
                 End If
             End If

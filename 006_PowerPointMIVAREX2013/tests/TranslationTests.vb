@@ -13,9 +13,14 @@ Public Class TranslationTests
         "<shape type=""msoChart"" name=""Chart""><title text=""売上"" /><shape type=""msoTextBox"" name=""CT""><p>表</p></shape></shape></slide>" &
         "</presentation>"
 
-    Private Function Start() As OfficeHost.Session
+    ' A text box, then an empty WordArt (the clipboard refuses empty text); a group.
+    Const PRES2 As String = "<presentation><slide><shape type=""msoTextBox"" name=""T""><p>翻訳</p></shape>" &
+        "<shape type=""msoTextEffect"" name=""W""/></slide><slide><shape type=""msoGroup"" name=""G"">" &
+        "<shape type=""msoTextBox"" name=""GT""><p>翻訳</p></shape></shape></slide></presentation>"
+
+    Private Function Start(Optional ByVal doc As String = PRES) As OfficeHost.Session
         Install("2", "T", "PowerPoint")
-        Dim host = StartHost(GetType(ThisAddIn).Assembly, PRES, ".xml")
+        Dim host = StartHost(GetType(ThisAddIn).Assembly, doc, ".xml")
         nCJ_JCSel = 2
         regDataNew.nCJJC_Sel = 2
         Return host
@@ -28,6 +33,13 @@ Public Class TranslationTests
     Private Function Text(ByVal slide As PowerPoint.Slide, ByVal name As String) As PowerPoint.TextRange
         Return slide.Shapes(name).TextFrame.TextRange
     End Function
+
+    ' The engine is closed and the translation mutex free again.
+    Private Sub AssertEngineReleased()
+        Assert.Equal(-2, JSWordClipTransClip(L_Select(2), 1, 4))
+        Assert.Equal(0, JSWordKjdllState(L_Select(2), "Set", "MutexTrans", 0))
+        JSWordKjdllState(L_Select(2), "Get", "MutexTrans", 0)
+    End Sub
 
     <Fact>
     Public Sub PresentationIsTranslatedIntoACopy()
@@ -69,11 +81,27 @@ Public Class TranslationTests
         Dim host = Start()
         regDataNew.bSelToClipboard = False
         host.Select("1/Body/7:5")
+        ' Cancelling the alert releases the engine.
+        Answer(Of COMJB7_AssertDialog)(Sub(f) f.ButtonCancel.PerformClick())
+        host.Click("範囲")
+        AssertEngineReleased()
         Answer(Of COMJB7_AssertDialog)(Sub(f) f.ButtonOK.PerformClick())
         host.Click("範囲")
         Dim body = Text(Active(host).Slides(1), "Body")
         Assert.Equal("こんにちは" & vbCr & "销售额" & vbVerticalTab & "合计", body.Text)
         Assert.Equal("SimSun", body.Paragraphs(2).Font.NameFarEast)
+        host.Close()
+    End Sub
+
+    <Fact>
+    Public Sub GroupInClipboardModeIsLeftAsItIs()
+        Dim host = Start(PRES2)
+        regDataNew.bSelToClipboard = True
+        JSWordAppInitial(L_Select(2), 3)
+        Assert.True(RGItemCall(Active(host).Slides(2).Shapes("G")))
+        JSWordClose(L_Select(2))
+        Assert.Equal("翻訳", Active(host).Slides(2).Shapes("G").GroupItems("GT").TextFrame.TextRange.Text)
+        Assert.Equal("翻译", Clipboard.GetText())
         host.Close()
     End Sub
 
