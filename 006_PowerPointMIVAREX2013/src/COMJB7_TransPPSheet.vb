@@ -57,8 +57,8 @@ Module COMJB7_TransPPSheet
 		frmTKeika.Show()
 
         ' From here on, every exit passes through ERR_PROC2 or ERR_PROC. Both make the MutexTrans
-        ' "Get" call that pairs with the "Set" on the next line.
-        On Error GoTo ERR_PROC2
+        ' "Get" call that pairs with the "Set" on the next line. A runtime error goes to ERR_PROC.
+        On Error GoTo ERR_PROC
         RC = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "MutexTrans", 1000)
 		
 		Call JSWordAppInitial(L_Select(regDataNew.nCJJC_Sel), 3) '補正ファイル、ユーザ辞書登録
@@ -84,7 +84,7 @@ Module COMJB7_TransPPSheet
 			System.Windows.Forms.Application.DoEvents()
 			
 			If frmTKeika.bSelTransFlag = True Then '　キャンセルボタンが押されたら、翻訳を中止
-				GoTo ERR_PROC2
+				GoTo ERR_PROC
 			End If
 			
 			' Embedded and linked OLE objects are never translated.
@@ -705,9 +705,10 @@ Module COMJB7_TransPPSheet
                 End If
             End If
         End With
-' This restores ERR_PROC2 as the handler after the notes step, or after skipping it.
+' This clears a notes error and restores ERR_PROC as the handler after the notes step.
 NOTES_ERR:
-        On Error GoTo ERR_PROC2
+        On Error GoTo -1
+        On Error GoTo ERR_PROC
 ' A SmartArt or chart failure enters here and goes through the same cleanup as a normal finish.
 TRANS_FIN:
 		

@@ -94,6 +94,17 @@ Public Class TranslationTests
     End Sub
 
     <Fact>
+    Public Sub SlideStoppedByAnErrorIsNotSavedAsDone()
+        Dim host = Start(PRES2)
+        host.Select("1")
+        WatchMessages()
+        Assert.Equal(-1L, COMJB7_TransPPSheet.TransSheet())
+        Assert.Equal("翻译", Text(Active(host).Slides(1), "T").Text)
+        Assert.DoesNotContain("翻译", IO.File.ReadAllText(Active(host).FullName))
+        host.Close()
+    End Sub
+
+    <Fact>
     Public Sub GroupInClipboardModeIsLeftAsItIs()
         Dim host = Start(PRES2)
         regDataNew.bSelToClipboard = True
