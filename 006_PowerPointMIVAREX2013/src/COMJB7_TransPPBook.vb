@@ -686,7 +686,8 @@ Trans_Main_Loop_Continue:
                     End If
                 End With
 Trans_Main_Loop_Afterしました:
-                ' Back to the main handler for the next slide.
+                ' A notes error is cleared, then back to the main handler for the next slide.
+                On Error GoTo -1
                 On Error GoTo Trans_Main_Loop_Break
             End With
         Next ixDlg

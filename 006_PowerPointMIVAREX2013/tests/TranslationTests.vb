@@ -94,6 +94,20 @@ Public Class TranslationTests
     End Sub
 
     <Fact>
+    Public Sub NotesPagesWithoutTextPlaceholderStillReleaseTheEngine()
+        Dim host = Start()
+        regDataNew.bCreateBook = False
+        regDataNew.bDisplayAlert = False
+        For Each slide As PowerPoint.Slide In Active(host).Slides
+            slide.NotesPage.Shapes.List.RemoveAt(1)
+        Next
+        host.Click("プレゼンテーション")
+        Assert.Equal("翻译", Text(Active(host).Slides(2), "T2").Text)
+        AssertEngineReleased()
+        host.Close()
+    End Sub
+
+    <Fact>
     Public Sub SlideStoppedByAnErrorIsNotSavedAsDone()
         Dim host = Start(PRES2)
         host.Select("1")
