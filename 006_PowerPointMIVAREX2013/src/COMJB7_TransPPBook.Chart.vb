@@ -6,8 +6,8 @@ Partial Module COMJB7_TransPPBook
     ''' <summary>
     ''' Translates the shapes drawn inside a chart, then the chart title one LF-separated segment
     ''' at a time, as TransAutoShape_Sub does for a shape. There is no error handler here, so an
-    ''' error reaches the caller's. Returns False when a SmartArt or shape inside fails, or the
-    ''' engine fails on the title.
+    ''' error reaches the caller's. Returns False when a SmartArt, shape, group or chart inside
+    ''' fails, or the engine fails on the title.
     ''' </summary>
     Public Function TransAutoShape_Chart(ByVal shapeObj As PowerPoint.Shape) As Boolean   'V1.03
         Dim txtShape As PowerPoint.Shape
@@ -23,9 +23,13 @@ Partial Module COMJB7_TransPPBook
 
         For Each txtShape In shapeObj.Chart.Shapes
             If txtShape.Type = MsoShapeType.msoGroup Then
-                TransAutoShape_Group(txtShape)
+                If TransAutoShape_Group(txtShape) = False Then
+                    Return False
+                End If
             ElseIf txtShape.Type = MsoShapeType.msoChart Then
-                TransAutoShape_Chart(txtShape)
+                If TransAutoShape_Chart(txtShape) = False Then
+                    Return False
+                End If
             ElseIf txtShape.Type = MsoShapeType.msoSmartArt Then
                 If TransAutoShape_SmartArt(txtShape) = False Then
                     Return False

@@ -719,8 +719,8 @@ Trans_Exit_Err:
         TransBook = -1
     End Function
     ''' <summary>
-    ''' Translates every node of a SmartArt shape. Returns False only when a runtime error reaches
-    ''' the exit label.
+    ''' Translates every node of a SmartArt shape. Returns False when a node's translation fails or
+    ''' a runtime error reaches the exit label.
     ''' </summary>
     Public Function TransAutoShape_SmartArt(ByVal shapeObj As PowerPoint.Shape) As Boolean   'V1.03
         Dim bRetStatus As Boolean
@@ -732,7 +732,7 @@ Trans_Exit_Err:
             bRetStatus = TransAutoShape_SmartArt_Sub(shapeObj.SmartArt.Nodes)
         End If
 
-        Return True
+        Return bRetStatus
 
 TransAutoShape_SmartArt_Exit:
         Return False
@@ -770,7 +770,9 @@ TransAutoShape_SmartArt_Exit:
                     SArtNodesObj.Item(i).TextFrame2.TextRange.Paste()
                 End If
                 If SArtNodesObj.Item(i).Nodes.Count > 0 Then
-                    TransAutoShape_SmartArt_Sub(SArtNodesObj.Item(i).Nodes)
+                    If TransAutoShape_SmartArt_Sub(SArtNodesObj.Item(i).Nodes) = False Then
+                        GoTo TransAutoShape_SmartArt_Sub_Exit
+                    End If
                 End If
             Next i
         End If
@@ -856,7 +858,7 @@ TransAutoShape_SmartArt_Sub_Exit:
         Return True
 
 Trans_Sub_Exit:
-        Return True
+        Return False
     End Function            '*v1.01
     ''' <summary>
     ''' Walks a group recursively. Nested groups recurse, charts are skipped, SmartArt goes to
@@ -870,7 +872,9 @@ Trans_Sub_Exit:
         For Each txtShape In shapeObj.GroupItems
 
             If txtShape.Type = MsoShapeType.msoGroup Then
-                TransAutoShape_Group(txtShape)
+                If TransAutoShape_Group(txtShape) = False Then
+                    Return False
+                End If
             ElseIf txtShape.Type = MsoShapeType.msoChart Then
 
             Else
