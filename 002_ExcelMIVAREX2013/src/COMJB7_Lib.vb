@@ -297,7 +297,7 @@ L0:
                             ' translation there. A negative return is taken as failure.
                             s = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 2)
                             If s < 0 Then
-                                GoTo err_return1
+                                GoTo err_return
                             Else
                                 strDst = My.Computer.Clipboard.GetText()
                                 ' The clipboard is cleared after reading, so this segment's result
@@ -380,14 +380,14 @@ err_return:
         For Each ShapeObj In ASObj.Shapes
 
             If ShapeObj.Type = 6 Then
-                TransAutoShape_Group(ShapeObj)
+                If Not TransAutoShape_Group(ShapeObj) Then Exit Function
             ElseIf ShapeObj.Type = Microsoft.Office.Core.MsoShapeType.msoChart Then
-                TransAutoShape_Chart(ShapeObj)
+                If Not TransAutoShape_Chart(ShapeObj) Then Exit Function
             ElseIf ShapeObj.Type = Microsoft.Office.Core.MsoShapeType.msoSmartArt Then
                 flg = TransAutoShape_SmartArt(ShapeObj)
 
-                ' The walk stops at the first SmartArt or text shape that fails. Shapes handled
-                ' before it keep their translation.
+                ' The walk stops at the first group, chart, SmartArt or text shape that fails.
+                ' Shapes handled before it keep their translation.
                 If flg = False Then Exit Function
 
             ElseIf ShapeObj.Type = 17 Or ShapeObj.Type = 1 Or ShapeObj.Type = 2 Then
@@ -421,9 +421,9 @@ err_return:
             If Shape_CHObj.Type = 6 Then
                 'Determine if the shape type is a group of shapes
                 'must run function to "unwind" the shapes within the group
-                TransAutoShape_Group(Shape_CHObj)
+                If Not TransAutoShape_Group(Shape_CHObj) Then GoTo err_return
             ElseIf Shape_CHObj.Type = Microsoft.Office.Core.MsoShapeType.msoChart Then
-                TransAutoShape_Chart(Shape_CHObj)
+                If Not TransAutoShape_Chart(Shape_CHObj) Then GoTo err_return
             ElseIf Shape_CHObj.Type = Microsoft.Office.Core.MsoShapeType.msoSmartArt Then
                 flg = TransAutoShape_SmartArt(Shape_CHObj)
 
@@ -467,9 +467,9 @@ err_return:
             If groupShape.Type = 6 Then
                 'Determine if the shape type is a group of shapes
                 'must run function to "unwind" the shapes within the group
-                TransAutoShape_Group(groupShape)
+                If Not TransAutoShape_Group(groupShape) Then GoTo err_return
             ElseIf groupShape.Type = Microsoft.Office.Core.MsoShapeType.msoChart Then
-                TransAutoShape_Chart(groupShape)
+                If Not TransAutoShape_Chart(groupShape) Then GoTo err_return
             ElseIf groupShape.Type = Microsoft.Office.Core.MsoShapeType.msoSmartArt Then
                 flg = TransAutoShape_SmartArt(groupShape)
 
@@ -501,7 +501,7 @@ err_return:
 
         End If
 
-        TransAutoShape_SmartArt = True
+        TransAutoShape_SmartArt = flg
 
         Exit Function
 
@@ -544,9 +544,10 @@ err_return:
 
                 End If
 
-                ' The function recurses into child nodes whether or not this node had text.
+                ' The function recurses into child nodes whether or not this node had text, and
+                ' a failure there ends this level the same way.
                 If SArtNodesObj(i).Nodes.Count > 0 Then
-                    TransAutoShape_SmartArt_Sub(SArtNodesObj(i).Nodes)
+                    If Not TransAutoShape_SmartArt_Sub(SArtNodesObj(i).Nodes) Then Exit Function
                 End If
 
             Next
@@ -636,7 +637,7 @@ err_return2:
         Exit Function
 
 err_return2:
-        TransAutoShape_Sub = True
+        TransAutoShape_Sub = False
 
     End Function
 

@@ -61,6 +61,21 @@ Public Class TranslationTests
     End Sub
 
     <Fact>
+    Public Sub ShapesReportAnEngineFailure()
+        Dim host = Start("<workbook><sheet name=""Sheet1""><shape type=""msoTextBox"" name=""T"" text=""会議"" />" &
+            "<shape type=""msoSmartArt"" name=""S""><node text=""""><node text=""資料"" /></node></shape>" &
+            "</sheet><sheet name=""Sheet2""><shape type=""msoGroup"" name=""G""><shape type=""msoAutoShape"" name=""R"" text=""売上"" /></shape></sheet></workbook>")
+        ' Closed for the direction, the engine returns a negative result for every text.
+        JSWordClose(L_Select(regDataNew.nCJJC_Sel))
+        Dim ws = Sheet(host, "Sheet1")
+        Assert.False(TransTextBox(ws))
+        Assert.False(TransAutoShape_Sub(ws.Shapes("T")))
+        Assert.False(TransAutoShape_SmartArt(ws.Shapes("S")))
+        Assert.False(TransAutoShape(Sheet(host, "Sheet2")))
+        host.Close()
+    End Sub
+
+    <Fact>
     Public Sub BookInPlaceAsksFirst()
         Dim host = Start(BOOK)
         regDataNew.bCreateBook = False
