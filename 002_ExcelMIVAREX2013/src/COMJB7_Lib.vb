@@ -738,7 +738,7 @@ err_return1:
         Exit Function
 
 err_return:
-        TransTextEffect = True
+        TransTextEffect = False
     End Function
     '==========================================================
     ' Func. TransHeaderFooter

@@ -318,11 +318,11 @@ Module JB7TransCJBook
                     If iRet > 0 Then
                         'クリップボードのデータを取り出し
                         strW = My.Computer.Clipboard.GetText()
-                        ' Only CR is replaced and LF is kept, so "a" CR LF "b" becomes "a" space
-                        ' LF "b" with the same length.
+                        ' CR and LF are both replaced, so "a" CR LF "b" becomes "a", two spaces, "b"
+                        ' with the same length.
                         For i = 1 To Len(strW)
                             '改行はスペースに変換
-                            If Asc(Mid(strW, i, 1)) = 13 Then
+                            If Asc(Mid(strW, i, 1)) = 13 Or Asc(Mid(strW, i, 1)) = 10 Then
                                 Mid(strW, i, 1) = " "
                             End If
                         Next

@@ -172,7 +172,7 @@ BADEXIT:
                                     strW = My.Computer.Clipboard.GetText()
                                     For i = 1 To Len(strW)
                                         '改行はスペースに変換
-                                        If Asc(Mid(strW, i, 1)) = 13 Then
+                                        If Asc(Mid(strW, i, 1)) = 13 Or Asc(Mid(strW, i, 1)) = 10 Then
                                             Mid(strW, i, 1) = " "
                                         End If
                                     Next
