@@ -436,6 +436,7 @@ ErrorHandle:
             regDataNew.nCJJC_Sel = nCJ_JCSel
             TransMethodBtn.Label = L_Select_Str(nCJ_JCSel)
         End If
+        TM_SelDialog.Dispose()
 ErrorHandle:
     End Sub
 
@@ -449,6 +450,7 @@ ErrorHandle:
         ' Shown modally; its result is not checked here.
         fDialog = New COMJB7EnvDialog
         fDialog.ShowDialog()
+        fDialog.Dispose()
 
 ErrorHandle:
     End Sub
