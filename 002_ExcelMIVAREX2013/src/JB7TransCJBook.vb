@@ -145,11 +145,13 @@ Module JB7TransCJBook
                         oExcel.Application.ScreenUpdating = True
                     End If
                     MsgBox("ブック翻訳に失敗しました。", MsgBoxStyle.OkOnly, "アドイン翻訳")
+                    RetVal = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
                     Exit Sub
                 End Try
             ElseIf regDataNew.bDisplayAlert Then
                 dlg1.ShowDialog()
                 If gbCanceled = True Then
+                    RetVal = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
                     Exit Sub
                 End If
                 oWb = oExcel.ActiveWorkbook
@@ -233,6 +235,8 @@ Module JB7TransCJBook
         End If
 
         JSWordClose(L_Select(regDataNew.nCJJC_Sel))
+
+        RetVal = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
 
         If bBatch = False Then
             dlg.Atoshimatu()

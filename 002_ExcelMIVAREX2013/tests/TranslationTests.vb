@@ -80,15 +80,19 @@ Public Class TranslationTests
         Dim host = Start(BOOK)
         regDataNew.bCreateBook = False
         Dim messages = WatchMessages()
+        ' The engine's translation lock is free again after a cancelled and after a finished run.
+        Dim lockFree = Function() (JSWordKjdllState(L_Select(2), "Set", "MutexTrans", 0) = 0) And (JSWordKjdllState(L_Select(2), "Get", "MutexTrans", 0) = 0)
         Answer(Of COMJB7_AssertDialog)(Sub(f) f.ButtonCancel.PerformClick())
         host.Click("ブック")
         Assert.Equal("こんにちは", Sheet(host, "Sheet1").Range("A1").Value)
+        Assert.True(lockFree())
 
         Answer(Of COMJB7_AssertDialog)(Sub(f) f.ButtonOK.PerformClick())
         host.Click("ブック")
         Dim xl = CType(host.Application, Excel.Application)
         Assert.Equal(1, xl.Workbooks.Count)
         Assert.Equal("你好", Sheet(host, "Sheet1").Range("A1").Value)
+        Assert.True(lockFree())
         host.Close()
     End Sub
 
