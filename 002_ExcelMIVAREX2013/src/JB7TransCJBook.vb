@@ -145,11 +145,13 @@ Module JB7TransCJBook
                         oExcel.Application.ScreenUpdating = True
                     End If
                     MsgBox("ブック翻訳に失敗しました。", MsgBoxStyle.OkOnly, "アドイン翻訳")
+                    RetVal = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
                     Exit Sub
                 End Try
             ElseIf regDataNew.bDisplayAlert Then
                 dlg1.ShowDialog()
                 If gbCanceled = True Then
+                    RetVal = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
                     Exit Sub
                 End If
                 oWb = oExcel.ActiveWorkbook
@@ -233,6 +235,8 @@ Module JB7TransCJBook
         End If
 
         JSWordClose(L_Select(regDataNew.nCJJC_Sel))
+
+        RetVal = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
 
         If bBatch = False Then
             dlg.Atoshimatu()
@@ -318,11 +322,11 @@ Module JB7TransCJBook
                     If iRet > 0 Then
                         'クリップボードのデータを取り出し
                         strW = My.Computer.Clipboard.GetText()
-                        ' Only CR is replaced and LF is kept, so "a" CR LF "b" becomes "a" space
-                        ' LF "b" with the same length.
+                        ' CR and LF are both replaced, so "a" CR LF "b" becomes "a", two spaces, "b"
+                        ' with the same length.
                         For i = 1 To Len(strW)
                             '改行はスペースに変換
-                            If Asc(Mid(strW, i, 1)) = 13 Then
+                            If Asc(Mid(strW, i, 1)) = 13 Or Asc(Mid(strW, i, 1)) = 10 Then
                                 Mid(strW, i, 1) = " "
                             End If
                         Next

@@ -61,19 +61,38 @@ Public Class TranslationTests
     End Sub
 
     <Fact>
+    Public Sub ShapesReportAnEngineFailure()
+        Dim host = Start("<workbook><sheet name=""Sheet1""><shape type=""msoTextBox"" name=""T"" text=""会議"" />" &
+            "<shape type=""msoSmartArt"" name=""S""><node text=""""><node text=""資料"" /></node></shape>" &
+            "</sheet><sheet name=""Sheet2""><shape type=""msoGroup"" name=""G""><shape type=""msoAutoShape"" name=""R"" text=""売上"" /></shape></sheet></workbook>")
+        ' Closed for the direction, the engine returns a negative result for every text.
+        JSWordClose(L_Select(regDataNew.nCJJC_Sel))
+        Dim ws = Sheet(host, "Sheet1")
+        Assert.False(TransTextBox(ws))
+        Assert.False(TransAutoShape_Sub(ws.Shapes("T")))
+        Assert.False(TransAutoShape_SmartArt(ws.Shapes("S")))
+        Assert.False(TransAutoShape(Sheet(host, "Sheet2")))
+        host.Close()
+    End Sub
+
+    <Fact>
     Public Sub BookInPlaceAsksFirst()
         Dim host = Start(BOOK)
         regDataNew.bCreateBook = False
         Dim messages = WatchMessages()
+        ' The engine's translation lock is free again after a cancelled and after a finished run.
+        Dim lockFree = Function() (JSWordKjdllState(L_Select(2), "Set", "MutexTrans", 0) = 0) And (JSWordKjdllState(L_Select(2), "Get", "MutexTrans", 0) = 0)
         Answer(Of COMJB7_AssertDialog)(Sub(f) f.ButtonCancel.PerformClick())
         host.Click("ブック")
         Assert.Equal("こんにちは", Sheet(host, "Sheet1").Range("A1").Value)
+        Assert.True(lockFree())
 
         Answer(Of COMJB7_AssertDialog)(Sub(f) f.ButtonOK.PerformClick())
         host.Click("ブック")
         Dim xl = CType(host.Application, Excel.Application)
         Assert.Equal(1, xl.Workbooks.Count)
         Assert.Equal("你好", Sheet(host, "Sheet1").Range("A1").Value)
+        Assert.True(lockFree())
         host.Close()
     End Sub
 
