@@ -40,18 +40,20 @@ Module COMJB7_TransPPSel
             Exit Function
         End If
 
-        ' The "Get" call on MutexTrans after endsub pairs with this call.
+        ' The "Get" call on MutexTrans after endsub, or on cancel below, pairs with this call.
         nNum = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "MutexTrans", 1000)
 
 
         JSWordAppInitial(L_Select(regDataNew.nCJJC_Sel), 3)
 
         ' Confirmation is asked only when the result goes back into the slide and alerts are on.
-        ' Cancelling returns -1.
+        ' Cancelling closes the engine, releases MutexTrans and returns -1.
         If regDataNew.bSelToClipboard = False Then
             If regDataNew.bDisplayAlert = True Then
                 AssDialog.ShowDialog()
                 If gbCanceled = True Then
+                    lClipCharas = JSWordClose(L_Select(regDataNew.nCJJC_Sel))
+                    nNum = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
                     JSVRSelTrans = -1
                     Exit Function
                 End If

@@ -183,6 +183,11 @@ Public Class TranslationTests
         Dim host = Start(PRES)
         regDataNew.bSelToClipboard = False
         host.Select("1/Body/1:5")
+        ' Cancel releases the engine's lock.
+        Answer(Of COMJB7_AssertDialog)(Sub(f) f.ButtonCancel.PerformClick())
+        host.Click("範囲")
+        Assert.Equal(0, JSWordKjdllState("51", "Set", "MutexTrans", 0))
+        JSWordKjdllState("51", "Get", "MutexTrans", 0)
         Answer(Of COMJB7_AssertDialog)(Sub(f) f.ButtonOK.PerformClick())
         host.Click("範囲")
         Dim body = Text(Active(host).Slides(1), "Body")
