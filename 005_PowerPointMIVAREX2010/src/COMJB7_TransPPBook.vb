@@ -24,7 +24,7 @@ Module COMJB7_TransPPBook
         Dim assertDlg As New COMJB7_AssertDialog
         Dim nParaRows As Integer, nParaCols As Integer
         Dim i As Integer, nLineCounter As Integer, iReturn As Long
-        Dim k As Integer, nLineCount1 As Integer, nCharCount As Integer
+        Dim k As Integer, nLineCount1 As Integer, nCharCount As Integer, nLineJoin As Integer
         Dim nAsc As Integer
         Dim l As Long
         Dim bParaHaveLine13 As Boolean  'sign of Paragraph include ver-line('
@@ -245,8 +245,13 @@ Module COMJB7_TransPPBook
                                                         ' lines not yet visited valid.
                                                         For nParaCols = .TextFrame.TextRange.Paragraphs(-1, -1).Count To 1 Step (-1)
                                                             For nLineCounter = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(-1, -1).Count To 1 Step (-1)
-                                                                nCharCount = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(-1, -1).Count
-                                                                nAsc = Asc(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(nCharCount, 1).Text)
+                                                                ' A line that the frame's width wrapped waits and is sent
+                                                                ' with the lines after it, up to the break, so a sentence
+                                                                ' goes whole.
+                                                                nLineJoin = nLineJoin + 1
+                                                                If nLineCounter > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter - 1, -1).Text, 1)) = 0 Then Continue For
+                                                                nCharCount = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(-1, -1).Count
+                                                                nAsc = Asc(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(nCharCount, 1).Text)
                                                                 ' The trailing break character is left out of the
                                                                 ' copied range so the paste replaces only the text
                                                                 ' and keeps the break. For example, "Hello" plus
@@ -263,15 +268,16 @@ Module COMJB7_TransPPBook
                                                                     ' is pasted back. The user's clipboard content is
                                                                     ' replaced, and it is cleared after each use so the
                                                                     ' next call never sees stale text.
-                                                                    .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(1, nCharCount).Copy()
+                                                                    .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(1, nCharCount).Copy()
                                                                     iReturn = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                                     If iReturn > 0 Then
-                                                                        .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(1, nCharCount).Paste()
+                                                                        .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(1, nCharCount).Paste()
                                                                         My.Computer.Clipboard.Clear()
                                                                     Else
                                                                         GoTo ErrTransBook_Shapes
                                                                     End If
                                                                 End If
+                                                                nLineJoin = 0
                                                             Next nLineCounter
                                                         Next nParaCols
                                                     Else
@@ -453,8 +459,10 @@ Module COMJB7_TransPPBook
                                         If bParaHaveLine13 Then
                                             For nParaCols = .TextFrame.TextRange.Paragraphs(-1, -1).Count To 1 Step (-1)
                                                 For nLineCounter = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(-1, -1).Count To 1 Step (-1)
-                                                    nCharCount = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(-1, -1).Count
-                                                    nAsc = Asc(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(nCharCount, 1).Text)
+                                                    nLineJoin = nLineJoin + 1
+                                                    If nLineCounter > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter - 1, -1).Text, 1)) = 0 Then Continue For
+                                                    nCharCount = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(-1, -1).Count
+                                                    nAsc = Asc(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(nCharCount, 1).Text)
 
                                                     If (nAsc = 13) Or (nAsc = 11) Or (nAsc = 10) Then
                                                         nCharCount = nCharCount - 1
@@ -462,15 +470,16 @@ Module COMJB7_TransPPBook
 
                                                     If nCharCount > 0 Then
                                                         K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
-                                                        .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(1, nCharCount).Copy()
+                                                        .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(1, nCharCount).Copy()
                                                         iReturn = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                         If iReturn > 0 Then
-                                                            .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(1, nCharCount).Paste()
+                                                            .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(1, nCharCount).Paste()
                                                             My.Computer.Clipboard.Clear()
                                                         Else
                                                             GoTo ErrTransBook_Shapes
                                                         End If
                                                     End If
+                                                    nLineJoin = 0
                                                 Next nLineCounter
                                             Next nParaCols
                                         Else
@@ -606,22 +615,25 @@ Module COMJB7_TransPPBook
                                                         If bParaHaveLine13 Then
                                                             For nParaCols = .TextFrame.TextRange.Paragraphs(-1, -1).Count To 1 Step (-1)
                                                                 For nMatsusaiNum = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(-1, -1).Count To 1 Step (-1)
-                                                                    nCharCount = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, -1).Characters(-1, -1).Count
-                                                                    nAsc = Asc(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, -1).Characters(nCharCount, 1).Text)
+                                                                    nLineJoin = nLineJoin + 1
+                                                                    If nMatsusaiNum > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum - 1, -1).Text, 1)) = 0 Then Continue For
+                                                                    nCharCount = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, nLineJoin).Characters(-1, -1).Count
+                                                                    nAsc = Asc(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, nLineJoin).Characters(nCharCount, 1).Text)
                                                                     If (nAsc = 13) Or (nAsc = 11) Or (nAsc = 10) Then
                                                                         nCharCount = nCharCount - 1
                                                                     End If
                                                                     If nCharCount > 0 Then
                                                                         K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
-                                                                        .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, -1).Characters(1, nCharCount).Copy()
+                                                                        .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, nLineJoin).Characters(1, nCharCount).Copy()
                                                                         iReturn = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                                         If iReturn > 0 Then
-                                                                            .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, -1).Characters(1, nCharCount).Paste()
+                                                                            .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, nLineJoin).Characters(1, nCharCount).Paste()
                                                                             My.Computer.Clipboard.Clear()
                                                                         Else
                                                                             GoTo ErrTransBook_Shapes
                                                                         End If
                                                                     End If
+                                                                    nLineJoin = 0
                                                                 Next nMatsusaiNum
                                                             Next nParaCols
                                                         Else
@@ -736,8 +748,10 @@ Module COMJB7_TransPPBook
                         If bParaHaveLine13 Then
                             For nParaCols = .TextRange.Paragraphs(-1, -1).Count To 1 Step (-1)
                                 For nLineCounter = .TextRange.Paragraphs(nParaCols, -1).Lines(-1, -1).Count To 1 Step (-1)
-                                    nCharCount = .TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(-1, -1).Count
-                                    nAsc = Asc(.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(nCharCount, 1).Text)
+                                    nLineJoin = nLineJoin + 1
+                                    If nLineCounter > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter - 1, -1).Text, 1)) = 0 Then Continue For
+                                    nCharCount = .TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(-1, -1).Count
+                                    nAsc = Asc(.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(nCharCount, 1).Text)
 
                                     If (nAsc = 13) Or (nAsc = 11) Or (nAsc = 10) Then
                                         nCharCount = nCharCount - 1
@@ -745,15 +759,16 @@ Module COMJB7_TransPPBook
 
                                     If nCharCount > 0 Then
                                         K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
-                                        .TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(1, nCharCount).Copy()
+                                        .TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(1, nCharCount).Copy()
                                         iReturn = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                         If iReturn > 0 Then
-                                            .TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(1, nCharCount).Paste()
+                                            .TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(1, nCharCount).Paste()
                                             My.Computer.Clipboard.Clear()
                                         Else
                                             GoTo ErrTransBook_Shapes
                                         End If
                                     End If
+                                    nLineJoin = 0
                                 Next nLineCounter
                             Next nParaCols
                         Else

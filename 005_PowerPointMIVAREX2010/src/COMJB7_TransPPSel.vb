@@ -27,6 +27,7 @@ Module COMJB7_TransPPSel
         Dim bCrEndFound As Boolean
         Dim lClipCharas As Long
         Dim nFontSize As Single
+        Dim nLineJoin As Integer
 
         CompleteDialog = New COMJB7_CompleteDialog
 
@@ -116,9 +117,16 @@ Module COMJB7_TransPPSel
                             nCount = .TextRange.Paragraphs(nStart).Lines.Count
                             While nCount >= 1
 
-                                nLastCharas = .TextRange.Paragraphs(nStart).Lines(nCount).Characters.Count
+                                ' A line that the frame's width wrapped waits and is sent with the lines
+                                ' after it, up to the break, so a sentence goes whole.
+                                nLineJoin = nLineJoin + 1
+                                If nCount > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextRange.Paragraphs(nStart).Lines(nCount - 1).Text, 1)) = 0 Then
+                                    nCount = nCount - 1
+                                    Continue While
+                                End If
+                                nLastCharas = .TextRange.Paragraphs(nStart).Lines(nCount, nLineJoin).Characters.Count
 
-                                nStartCr = Asc(.TextRange.Paragraphs(nStart).Lines(nCount).Characters(nLastCharas, 1).Text)
+                                nStartCr = Asc(.TextRange.Paragraphs(nStart).Lines(nCount, nLineJoin).Characters(nLastCharas, 1).Text)
                                 ' A trailing CR, vertical tab or LF is left out of the copy so the
                                 ' break survives the paste. For example, "abc" plus Chr(11) has 4
                                 ' characters, so 3 are copied and replaced.
@@ -131,7 +139,7 @@ Module COMJB7_TransPPSel
                                 If nLastCharas > 0 Then
 
                                     nNum = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
-                                    .TextRange.Paragraphs(nStart).Lines(nCount).Characters(1, nLastCharas).Copy()
+                                    .TextRange.Paragraphs(nStart).Lines(nCount, nLineJoin).Characters(1, nLastCharas).Copy()
                                     lClipCharas = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                     ' A count of 0 or less stops conversion at endsub. Lines
                                     ' already pasted stay converted.
@@ -141,20 +149,21 @@ Module COMJB7_TransPPSel
                                         GoTo endsub
                                     End If
 
-                                    .TextRange.Paragraphs(nStart).Lines(nCount).LanguageID = L_Select_LangID(regDataNew.nCJJC_Sel)
+                                    .TextRange.Paragraphs(nStart).Lines(nCount, nLineJoin).LanguageID = L_Select_LangID(regDataNew.nCJJC_Sel)
 
                                     ' Names ending in "3" set the ASCII font; all others set the
                                     ' Far East font.
                                     If Right(L_Select(regDataNew.nCJJC_Sel), 1) = "3" Then
-                                        .TextRange.Paragraphs(nStart).Lines(nCount).Font.NameAscii = L_Select_Font(regDataNew.nCJJC_Sel, 1)
+                                        .TextRange.Paragraphs(nStart).Lines(nCount, nLineJoin).Font.NameAscii = L_Select_Font(regDataNew.nCJJC_Sel, 1)
                                     Else
-                                        .TextRange.Paragraphs(nStart).Lines(nCount).Font.NameFarEast = L_Select_Font(regDataNew.nCJJC_Sel, 1)
+                                        .TextRange.Paragraphs(nStart).Lines(nCount, nLineJoin).Font.NameFarEast = L_Select_Font(regDataNew.nCJJC_Sel, 1)
                                     End If
 
-                                    .TextRange.Paragraphs(nStart).Lines(nCount).Characters(1, nLastCharas).Paste()
+                                    .TextRange.Paragraphs(nStart).Lines(nCount, nLineJoin).Characters(1, nLastCharas).Paste()
                                     My.Computer.Clipboard.Clear()
 
                                 End If
+                                nLineJoin = 0
                                 nCount = nCount - 1
                             End While
                         Next

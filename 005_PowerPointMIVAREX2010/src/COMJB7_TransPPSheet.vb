@@ -16,6 +16,7 @@ Module COMJB7_TransPPSheet
         Dim CellColumn, CellRow As Integer
         Dim ParagraphLeng, pwk As Integer
         Dim pwk2 As Integer
+        Dim LineJoin As Integer
         Dim Result As Long
         Dim strDllProcID As String
         Dim oSlide As PowerPoint.Slide
@@ -233,13 +234,16 @@ Module COMJB7_TransPPSheet
                                                     ' backwards. Replacing a line can reflow the rest of
                                                     ' its paragraph and everything after it, but it does
                                                     ' not move the lines still to be done. Lines counts
-                                                    ' wrapped lines as well as manual breaks, so in this
-                                                    ' mode each displayed line is sent on its own.
+                                                    ' wrapped lines as well as manual breaks, so a wrapped
+                                                    ' line waits and is sent with the lines after it, up to
+                                                    ' the break: each sentence goes whole.
                                                     For ParagraphWork = oShape.TextFrame.TextRange.Paragraphs.Count To 1 Step -1
 
                                                         For LineWork = oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines.Count To 1 Step -1
-                                                            pwk2 = oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count()
-                                                            pwk = Asc(oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(pwk2).Text)
+                                                            LineJoin = LineJoin + 1
+                                                            If LineWork > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork - 1).Text, 1)) = 0 Then Continue For
+                                                            pwk2 = oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters.Count()
+                                                            pwk = Asc(oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(pwk2).Text)
                                                             Select Case pwk
                                                                 Case 13, 11, 10
                                                                     ' A trailing paragraph mark (13), line break (11) or
@@ -258,10 +262,10 @@ Module COMJB7_TransPPSheet
 
                                                                 ' Copy and Paste replace only these characters, so
                                                                 ' the break after them stays where it was.
-                                                                oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(1, pwk2).Copy()
+                                                                oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Copy()
                                                                 Result = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                                 If Result > 0 Then
-                                                                    oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(1, pwk2).Paste()
+                                                                    oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Paste()
                                                                     My.Computer.Clipboard.Clear()
                                                                 Else
                                                                     ' When a line fails, the later lines are already
@@ -270,6 +274,7 @@ Module COMJB7_TransPPSheet
                                                                     GoTo TransNext
                                                                 End If
                                                             End If
+                                                            LineJoin = 0
                                                         Next '---LineWork---
 
                                                     Next '---ParagraphWork---
@@ -505,9 +510,11 @@ Module COMJB7_TransPPSheet
                                                     For ParagraphWork = .TextFrame.TextRange.Paragraphs.Count To 1 Step -1
 
                                                         For LineWork = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines.Count To 1 Step -1
+                                                            LineJoin = LineJoin + 1
+                                                            If LineWork > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork - 1).Text, 1)) = 0 Then Continue For
 
-                                                            pwk2 = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count
-                                                            pwk = Asc(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(pwk2).Text)
+                                                            pwk2 = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters.Count
+                                                            pwk = Asc(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(pwk2).Text)
                                                             Select Case pwk
                                                                 Case 13, 11, 10
                                                                     ' The trailing break is kept out of the range, as in
@@ -522,15 +529,16 @@ Module COMJB7_TransPPSheet
 
                                                                 Result = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
 
-                                                                .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(1, pwk2).Copy()
+                                                                .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Copy()
                                                                 Result = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                                 If Result > 0 Then
-                                                                    .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(1, pwk2).Paste()
+                                                                    .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Paste()
                                                                     My.Computer.Clipboard.Clear()
                                                                 Else
                                                                     GoTo TransNext
                                                                 End If
                                                             End If
+                                                            LineJoin = 0
                                                         Next '---LineWork---
 
                                                     Next '---ParagraphWork---
@@ -706,8 +714,10 @@ Module COMJB7_TransPPSheet
                                                                             ' trailing break left in place.
                                                                             For ParagraphWork = .TextFrame.TextRange.Paragraphs.Count To 1 Step -1
                                                                                 For LineWork = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines.Count To 1 Step -1
-                                                                                    pwk2 = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count()
-                                                                                    pwk = Asc(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(pwk2).Text)
+                                                                                    LineJoin = LineJoin + 1
+                                                                                    If LineWork > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork - 1).Text, 1)) = 0 Then Continue For
+                                                                                    pwk2 = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters.Count()
+                                                                                    pwk = Asc(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(pwk2).Text)
                                                                                     Select Case pwk
                                                                                         Case 13, 11, 10
                                                                                             pwk2 = pwk2 - 1
@@ -717,15 +727,16 @@ Module COMJB7_TransPPSheet
                                                                                     If pwk2 > 0 Then
                                                                                         Result = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
 
-                                                                                        .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(1, pwk2).Copy()
+                                                                                        .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Copy()
                                                                                         Result = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                                                         If Result > 0 Then
-                                                                                            .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(1, pwk2).Paste()
+                                                                                            .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Paste()
                                                                                             My.Computer.Clipboard.Clear()
                                                                                         Else
                                                                                             GoTo TransNext
                                                                                         End If
                                                                                     End If
+                                                                                    LineJoin = 0
                                                                                 Next '---LineWork---
 
                                                                             Next '---ParagraphWork---
@@ -876,8 +887,10 @@ NOSELECTION:
 
                     For ParagraphWork = .TextRange.Paragraphs.Count To 1 Step -1
                         For LineWork = .TextRange.Paragraphs(ParagraphWork).Lines.Count To 1 Step -1
-                            pwk2 = .TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count()
-                            pwk = Asc(.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(pwk2).Text)
+                            LineJoin = LineJoin + 1
+                            If LineWork > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextRange.Paragraphs(ParagraphWork).Lines(LineWork - 1).Text, 1)) = 0 Then Continue For
+                            pwk2 = .TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters.Count()
+                            pwk = Asc(.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(pwk2).Text)
                             Select Case pwk
                                 Case 13, 11, 10
                                     pwk2 = pwk2 - 1
@@ -888,10 +901,10 @@ NOSELECTION:
 
                                 Result = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
 
-                                .TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(1, pwk2).Copy()
+                                .TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Copy()
                                 Result = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                 If Result > 0 Then
-                                    .TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(1, pwk2).Paste()
+                                    .TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Paste()
                                     My.Computer.Clipboard.Clear()
                                 Else
                                     ' A failed notes line ends the run through TransNext. The
@@ -899,6 +912,7 @@ NOSELECTION:
                                     GoTo TransNext
                                 End If
                             End If
+                            LineJoin = 0
                         Next '---LineWork---
                     Next '---ParagraphWork---
                 Else

@@ -119,6 +119,29 @@ Public Class TranslationTests
     End Sub
 
     <Fact>
+    Public Sub WrappedLinesGoWithTheirSentenceUpToTheBreak()
+        ' こんにちは wraps after four characters; the line break switches to line by line.
+        Const P As String = "<p>売上<br/>こんにちは</p>"
+        Dim notes = "<p>売上<br/>" & New String("あ"c, 25) & "こんにちは</p>"
+        For Each button In {"範囲", "スライド", "プレゼンテーション"}
+            Dim host = InPlace("<presentation><slide><shape type=""msoTextBox"" name=""T"" width=""72"">" & P & "</shape>" &
+                "<shape type=""msoGroup"" name=""G""><shape type=""msoGroup"" name=""G2""><shape type=""msoTextBox"" name=""B"" width=""72"">" & P & "</shape></shape></shape>" &
+                "<shape type=""msoTable"" name=""Tb""><table><tr><td width=""72"">" & P & "</td></tr></table></shape><notes>" & notes & "</notes></slide></presentation>")
+            regDataNew.bSelToClipboard = False
+            host.Select("1/T/*")
+            host.Click(button)
+            Dim slide = Active(host).Slides(1)
+            Assert.Equal("销售额" & vbVerticalTab & "你好", Text(slide, "T").Text)
+            If button <> "範囲" Then
+                Assert.Equal("销售额" & vbVerticalTab & "你好", slide.Shapes("G2").GroupItems("B").TextFrame.TextRange.Text)
+                Assert.Equal("销售额" & vbVerticalTab & "你好", slide.Shapes("Tb").Table.Cell(1, 1).Shape.TextFrame.TextRange.Text)
+                Assert.EndsWith("你好", slide.NotesPage.Shapes.Placeholders(2).TextFrame.TextRange.Text)
+            End If
+            host.Close()
+        Next
+    End Sub
+
+    <Fact>
     Public Sub WordArtSmartArtAndChartAreTranslated()
         Dim host = InPlace("<presentation><slide><shape type=""msoTextEffect"" name=""W""><p>翻訳</p></shape>" &
             "<shape type=""msoSmartArt"" name=""S""><node text=""会議""><node text=""資料"" /></node></shape>" &
