@@ -793,6 +793,8 @@ Module COMJB7_TransPPBook
                 End With
 
 TRANS_CONTINUEP:
+                ' GoTo -1 ends the handling of a notes error, so later errors reach the handler again.
+                On Error GoTo -1
                 On Error GoTo ErrTransBook_Shapes
             End With
         Next i
