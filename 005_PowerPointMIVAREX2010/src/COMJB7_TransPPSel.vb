@@ -187,7 +187,7 @@ Module COMJB7_TransPPSel
                         Else
                             .TextRange.Font.NameFarEast = L_Select_Font(regDataNew.nCJJC_Sel, 1)
                         End If
-                        .TextRange.Text = My.Computer.Clipboard.GetText()
+                        .TextRange.Paste()
                         My.Computer.Clipboard.Clear()
 
                     End If
