@@ -77,7 +77,7 @@ Module COMJB7_TransPPSel
                     ' In clipboard mode the converted text stays on the clipboard and the
                     ' selection is not changed. The returned flag also gates the completion dialog
                     ' below.
-                    bLocaleChanged = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
+                    bLocaleChanged = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4) > 0
                     If bLocaleChanged = True Then
                         GoTo endsub
                     End If
@@ -199,7 +199,7 @@ Module COMJB7_TransPPSel
         End With
 
 ' Reached on success, on failed conversion and on any runtime error. It always closes the engine
-' and returns 0, so -1 comes only from the early exits.
+' and returns 0, or -1 after a runtime error, as the early exits do.
 endsub:
 
         lClipCharas = JSWordClose(L_Select(regDataNew.nCJJC_Sel))
@@ -208,7 +208,7 @@ endsub:
             CompleteDialog.Show()
         End If
 
-        JSVRSelTrans = 0
+        If Err.Number <> 0 Then JSVRSelTrans = -1 Else JSVRSelTrans = 0
         nNum = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
 
     End Function
