@@ -57,6 +57,7 @@ Module COMJB7_TransPPBook
             Else
                 If regDataNew.bDisplayAlert Then
                     assertDlg.ShowDialog()
+                    assertDlg.Dispose()
                     ' gbCanceled is read after the dialog closes. When it is true, the run ends
                     ' with -1 before anything has been changed.
                     If gbCanceled Then

@@ -52,6 +52,7 @@ Module COMJB7_TransPPSel
         If regDataNew.bSelToClipboard = False Then
             If regDataNew.bDisplayAlert = True Then
                 AssDialog.ShowDialog()
+                AssDialog.Dispose()
                 If gbCanceled = True Then
                     lClipCharas = JSWordClose(L_Select(regDataNew.nCJJC_Sel))
                     nNum = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)

@@ -50,6 +50,7 @@ Module COMJB7_TransPPSheet
             ' >>>既存のシートを翻訳する <<<
             If regDataNew.bDisplayAlert = True Then
                 Call CM.ShowDialog()
+                CM.Dispose()
                 ' This is read after the modal dialog closes. When it is set, -1 is returned
                 ' before any shape is touched.
                 If gbCanceled Then

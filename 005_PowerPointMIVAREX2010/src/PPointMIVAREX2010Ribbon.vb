@@ -591,6 +591,7 @@ Catch1:
             regDataNew.nCJJC_Sel = nCJ_JCSel
             TransMethodBtn.Label = L_Select_Str(nCJ_JCSel)
         End If
+        TMSelForm.Dispose()
 
 Catch1:
 
@@ -637,6 +638,7 @@ Catch1:
         Dim Dialog As COMJB7EnvDialog
         Dialog = New COMJB7EnvDialog
         Dialog.ShowDialog()
+        Dialog.Dispose()
 
 Catch1:
 
