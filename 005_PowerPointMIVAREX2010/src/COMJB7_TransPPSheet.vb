@@ -147,8 +147,8 @@ Module COMJB7_TransPPSheet
                                         Result = TransAutoShape_SmartArt(oShape)
                                         ' Result is a Long, and True converts to -1, so this test
                                         ' passes only when Result is -1. Any other value leaves
-                                        ' the whole slide through TransNextShape rather than
-                                        ' moving on to the next group member.
+                                        ' the rest of the group through TransNextShape and goes
+                                        ' on with the next shape.
                                         If Result = True Then
                                             '翻訳実行
                                         Else
@@ -425,8 +425,8 @@ Module COMJB7_TransPPSheet
                             If .Type = Microsoft.Office.Core.MsoShapeType.msoSmartArt Then
                                 Result = TransAutoShape_SmartArt(oSlide.Shapes(i))
                                 ' As in the group path, only a result of -1 counts as True here.
-                                ' Anything else jumps to TransNextShape, which ends the shape
-                                ' loop.
+                                ' Anything else jumps to TransNextShape, which goes on with
+                                ' the next shape.
                                 If Result = True Then
                                     '翻訳実行
                                 Else
@@ -437,7 +437,7 @@ Module COMJB7_TransPPSheet
                                 If .Type = Microsoft.Office.Core.MsoShapeType.msoChart Then
                                     Result = TransAutoShape_Chart(oSlide.Shapes(i))
                                     ' The same -1 test applies to charts. A failing chart also
-                                    ' ends the shape loop and skips the notes.
+                                    ' goes on with the next shape.
                                     If Result = True Then
                                         '翻訳実行
                                     Else
@@ -848,6 +848,8 @@ Module COMJB7_TransPPSheet
                     End If
                 End With
             End If
+' Reached by jumps from the SmartArt and chart branches, which go on with the next shape.
+TransNextShape:  '---未処理後の図形へ-----
         Next '---Sheps繰返し-----
 
 ' Reached only by finishing the shape loop. A cancel jumps past it, so the notes stay
@@ -947,9 +949,6 @@ TransNotes:
         On Error GoTo TransNext
 
 
-' Reached by jumps from the SmartArt and chart branches. Because it lies after the notes step,
-' those jumps end the shape loop, skip the notes and finish through TransNext, which returns 0.
-TransNextShape:  '---未処理後の図形へ-----
         oSlide = Nothing
 
 ' Several paths reach this point: cancel, a failed translation in any text-frame, table or notes
