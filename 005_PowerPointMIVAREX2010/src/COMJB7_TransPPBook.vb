@@ -888,7 +888,9 @@ ErrTransAutoShape_SmartArt:
                 End If
 
                 If SArtNodesObj(i).Nodes.Count > 0 Then
-                    TransAutoShape_SmartArt_Sub(SArtNodesObj(i).Nodes)
+                    If TransAutoShape_SmartArt_Sub(SArtNodesObj(i).Nodes) = False Then
+                        GoTo ErrTransAutoShape_SmartArt_Sub
+                    End If
                 End If
             Next
         End If
@@ -1105,6 +1107,7 @@ ErrTransAutoShape_SubAndTest:
         Exit Function
 
 ErrTransAutoShape_Sub:
+        TransAutoShape_Sub = False
 
     End Function
 
