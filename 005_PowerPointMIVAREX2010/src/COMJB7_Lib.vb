@@ -40,7 +40,7 @@ Partial Module COMJB7_Lib
         Public Subscript As Microsoft.Office.Core.MsoTriState
         Public Superscript As Microsoft.Office.Core.MsoTriState
         Public Underline As Microsoft.Office.Core.MsoTriState
-        Public Size As Integer
+        Public Size As Single
         Public Color As Integer
         Public Bold As Microsoft.Office.Core.MsoTriState
     End Structure

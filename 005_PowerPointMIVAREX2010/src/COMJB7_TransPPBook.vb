@@ -211,7 +211,7 @@ Module COMJB7_TransPPBook
                                                         FT_Array(nParaCols).Subscript = .TextFrame.TextRange.Paragraphs(nParaCols).Characters(1).Font.Subscript
                                                         FT_Array(nParaCols).Superscript = .TextFrame.TextRange.Paragraphs(nParaCols).Characters(1).Font.Superscript
                                                         FT_Array(nParaCols).Underline = .TextFrame.TextRange.Paragraphs(nParaCols).Characters(1).Font.Underline
-                                                        FT_Array(nParaCols).Size = CInt(.TextFrame.TextRange.Paragraphs(nParaCols).Characters(1).Font.Size)
+                                                        FT_Array(nParaCols).Size = .TextFrame.TextRange.Paragraphs(nParaCols).Characters(1).Font.Size
                                                         FT_Array(nParaCols).Color = .TextFrame.TextRange.Paragraphs(nParaCols).Characters(1).Font.Color.RGB
                                                         ' This is the width baseline for the shrink-to-width
                                                         ' loop further down. CInt rounds it to a whole
@@ -437,7 +437,7 @@ Module COMJB7_TransPPBook
                                             FT_Array(nParaCols).Subscript = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Subscript
                                             FT_Array(nParaCols).Superscript = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Superscript
                                             FT_Array(nParaCols).Underline = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Underline
-                                            FT_Array(nParaCols).Size = CInt(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Size)
+                                            FT_Array(nParaCols).Size = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Size
                                             FT_Array(nParaCols).Color = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Color.RGB
                                             FT_Array(nParaCols).Bold = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Bold
                                             nParagraphLineWidth(nParaCols) = CInt(.TextFrame.TextRange.Paragraphs(nParaCols, -1).BoundWidth)
@@ -595,7 +595,7 @@ Module COMJB7_TransPPBook
                                                             FT_Array(nParaCols).Subscript = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Subscript
                                                             FT_Array(nParaCols).Superscript = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Superscript
                                                             FT_Array(nParaCols).Underline = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Underline
-                                                            FT_Array(nParaCols).Size = CInt(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Size)
+                                                            FT_Array(nParaCols).Size = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Size
                                                             FT_Array(nParaCols).Color = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Color.RGB
                                                             nParagraphLineWidth(nParaCols) = CInt(.TextFrame.TextRange.Paragraphs(nParaCols, -1).BoundWidth)
                                                         Next
