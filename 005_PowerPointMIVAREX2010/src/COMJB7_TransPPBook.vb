@@ -989,10 +989,10 @@ ErrTransAutoShape_SmartArt_Sub:
                                 iClip = iClip - 1
                             End If
 
-                            If Asc(Mid$(sClip, iClip, 1)) = 10 Then
+                            If iClip > 0 AndAlso Asc(Mid$(sClip, iClip, 1)) = 10 Then
                                 iClip = iClip - 1
                             End If
-                            If Asc(Mid$(sClip, iClip, 1)) = 13 Then
+                            If iClip > 0 AndAlso Asc(Mid$(sClip, iClip, 1)) = 13 Then
                                 iClip = iClip - 1
                             End If
                         End If
@@ -1079,10 +1079,10 @@ ErrTransAutoShape_SubAndTest:
                             iClip = iClip - 1
                         End If
 
-                        If Asc(Mid$(sClip, iClip, 1)) = 10 Then
+                        If iClip > 0 AndAlso Asc(Mid$(sClip, iClip, 1)) = 10 Then
                             iClip = iClip - 1
                         End If
-                        If Asc(Mid$(sClip, iClip, 1)) = 13 Then
+                        If iClip > 0 AndAlso Asc(Mid$(sClip, iClip, 1)) = 13 Then
                             iClip = iClip - 1
                         End If
                     End If
