@@ -24,7 +24,7 @@ Module COMJB7_TransPPBook
         Dim assertDlg As New COMJB7_AssertDialog
         Dim nParaRows As Integer, nParaCols As Integer
         Dim i As Integer, nLineCounter As Integer, iReturn As Long
-        Dim k As Integer, nLineCount1 As Integer, nCharCount As Integer
+        Dim k As Integer, nLineCount1 As Integer, nCharCount As Integer, nLineJoin As Integer
         Dim nAsc As Integer
         Dim l As Long
         Dim bParaHaveLine13 As Boolean  'sign of Paragraph include ver-line('
@@ -57,6 +57,7 @@ Module COMJB7_TransPPBook
             Else
                 If regDataNew.bDisplayAlert Then
                     assertDlg.ShowDialog()
+                    assertDlg.Dispose()
                     ' gbCanceled is read after the dialog closes. When it is true, the run ends
                     ' with -1 before anything has been changed.
                     If gbCanceled Then
@@ -210,7 +211,7 @@ Module COMJB7_TransPPBook
                                                         FT_Array(nParaCols).Subscript = .TextFrame.TextRange.Paragraphs(nParaCols).Characters(1).Font.Subscript
                                                         FT_Array(nParaCols).Superscript = .TextFrame.TextRange.Paragraphs(nParaCols).Characters(1).Font.Superscript
                                                         FT_Array(nParaCols).Underline = .TextFrame.TextRange.Paragraphs(nParaCols).Characters(1).Font.Underline
-                                                        FT_Array(nParaCols).Size = CInt(.TextFrame.TextRange.Paragraphs(nParaCols).Characters(1).Font.Size)
+                                                        FT_Array(nParaCols).Size = .TextFrame.TextRange.Paragraphs(nParaCols).Characters(1).Font.Size
                                                         FT_Array(nParaCols).Color = .TextFrame.TextRange.Paragraphs(nParaCols).Characters(1).Font.Color.RGB
                                                         ' This is the width baseline for the shrink-to-width
                                                         ' loop further down. CInt rounds it to a whole
@@ -245,8 +246,13 @@ Module COMJB7_TransPPBook
                                                         ' lines not yet visited valid.
                                                         For nParaCols = .TextFrame.TextRange.Paragraphs(-1, -1).Count To 1 Step (-1)
                                                             For nLineCounter = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(-1, -1).Count To 1 Step (-1)
-                                                                nCharCount = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(-1, -1).Count
-                                                                nAsc = Asc(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(nCharCount, 1).Text)
+                                                                ' A line that the frame's width wrapped waits and is sent
+                                                                ' with the lines after it, up to the break, so a sentence
+                                                                ' goes whole.
+                                                                nLineJoin = nLineJoin + 1
+                                                                If nLineCounter > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter - 1, -1).Text, 1)) = 0 Then Continue For
+                                                                nCharCount = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(-1, -1).Count
+                                                                nAsc = Asc(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(nCharCount, 1).Text)
                                                                 ' The trailing break character is left out of the
                                                                 ' copied range so the paste replaces only the text
                                                                 ' and keeps the break. For example, "Hello" plus
@@ -263,15 +269,16 @@ Module COMJB7_TransPPBook
                                                                     ' is pasted back. The user's clipboard content is
                                                                     ' replaced, and it is cleared after each use so the
                                                                     ' next call never sees stale text.
-                                                                    .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(1, nCharCount).Copy()
+                                                                    .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(1, nCharCount).Copy()
                                                                     iReturn = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                                     If iReturn > 0 Then
-                                                                        .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(1, nCharCount).Paste()
+                                                                        .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(1, nCharCount).Paste()
                                                                         My.Computer.Clipboard.Clear()
                                                                     Else
                                                                         GoTo ErrTransBook_Shapes
                                                                     End If
                                                                 End If
+                                                                nLineJoin = 0
                                                             Next nLineCounter
                                                         Next nParaCols
                                                     Else
@@ -430,7 +437,7 @@ Module COMJB7_TransPPBook
                                             FT_Array(nParaCols).Subscript = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Subscript
                                             FT_Array(nParaCols).Superscript = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Superscript
                                             FT_Array(nParaCols).Underline = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Underline
-                                            FT_Array(nParaCols).Size = CInt(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Size)
+                                            FT_Array(nParaCols).Size = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Size
                                             FT_Array(nParaCols).Color = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Color.RGB
                                             FT_Array(nParaCols).Bold = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Bold
                                             nParagraphLineWidth(nParaCols) = CInt(.TextFrame.TextRange.Paragraphs(nParaCols, -1).BoundWidth)
@@ -453,8 +460,10 @@ Module COMJB7_TransPPBook
                                         If bParaHaveLine13 Then
                                             For nParaCols = .TextFrame.TextRange.Paragraphs(-1, -1).Count To 1 Step (-1)
                                                 For nLineCounter = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(-1, -1).Count To 1 Step (-1)
-                                                    nCharCount = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(-1, -1).Count
-                                                    nAsc = Asc(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(nCharCount, 1).Text)
+                                                    nLineJoin = nLineJoin + 1
+                                                    If nLineCounter > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter - 1, -1).Text, 1)) = 0 Then Continue For
+                                                    nCharCount = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(-1, -1).Count
+                                                    nAsc = Asc(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(nCharCount, 1).Text)
 
                                                     If (nAsc = 13) Or (nAsc = 11) Or (nAsc = 10) Then
                                                         nCharCount = nCharCount - 1
@@ -462,15 +471,16 @@ Module COMJB7_TransPPBook
 
                                                     If nCharCount > 0 Then
                                                         K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
-                                                        .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(1, nCharCount).Copy()
+                                                        .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(1, nCharCount).Copy()
                                                         iReturn = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                         If iReturn > 0 Then
-                                                            .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(1, nCharCount).Paste()
+                                                            .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(1, nCharCount).Paste()
                                                             My.Computer.Clipboard.Clear()
                                                         Else
                                                             GoTo ErrTransBook_Shapes
                                                         End If
                                                     End If
+                                                    nLineJoin = 0
                                                 Next nLineCounter
                                             Next nParaCols
                                         Else
@@ -585,7 +595,7 @@ Module COMJB7_TransPPBook
                                                             FT_Array(nParaCols).Subscript = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Subscript
                                                             FT_Array(nParaCols).Superscript = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Superscript
                                                             FT_Array(nParaCols).Underline = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Underline
-                                                            FT_Array(nParaCols).Size = CInt(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Size)
+                                                            FT_Array(nParaCols).Size = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Size
                                                             FT_Array(nParaCols).Color = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Characters(1, -1).Font.Color.RGB
                                                             nParagraphLineWidth(nParaCols) = CInt(.TextFrame.TextRange.Paragraphs(nParaCols, -1).BoundWidth)
                                                         Next
@@ -606,22 +616,25 @@ Module COMJB7_TransPPBook
                                                         If bParaHaveLine13 Then
                                                             For nParaCols = .TextFrame.TextRange.Paragraphs(-1, -1).Count To 1 Step (-1)
                                                                 For nMatsusaiNum = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(-1, -1).Count To 1 Step (-1)
-                                                                    nCharCount = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, -1).Characters(-1, -1).Count
-                                                                    nAsc = Asc(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, -1).Characters(nCharCount, 1).Text)
+                                                                    nLineJoin = nLineJoin + 1
+                                                                    If nMatsusaiNum > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum - 1, -1).Text, 1)) = 0 Then Continue For
+                                                                    nCharCount = .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, nLineJoin).Characters(-1, -1).Count
+                                                                    nAsc = Asc(.TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, nLineJoin).Characters(nCharCount, 1).Text)
                                                                     If (nAsc = 13) Or (nAsc = 11) Or (nAsc = 10) Then
                                                                         nCharCount = nCharCount - 1
                                                                     End If
                                                                     If nCharCount > 0 Then
                                                                         K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
-                                                                        .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, -1).Characters(1, nCharCount).Copy()
+                                                                        .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, nLineJoin).Characters(1, nCharCount).Copy()
                                                                         iReturn = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                                         If iReturn > 0 Then
-                                                                            .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, -1).Characters(1, nCharCount).Paste()
+                                                                            .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, nLineJoin).Characters(1, nCharCount).Paste()
                                                                             My.Computer.Clipboard.Clear()
                                                                         Else
                                                                             GoTo ErrTransBook_Shapes
                                                                         End If
                                                                     End If
+                                                                    nLineJoin = 0
                                                                 Next nMatsusaiNum
                                                             Next nParaCols
                                                         Else
@@ -736,8 +749,10 @@ Module COMJB7_TransPPBook
                         If bParaHaveLine13 Then
                             For nParaCols = .TextRange.Paragraphs(-1, -1).Count To 1 Step (-1)
                                 For nLineCounter = .TextRange.Paragraphs(nParaCols, -1).Lines(-1, -1).Count To 1 Step (-1)
-                                    nCharCount = .TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(-1, -1).Count
-                                    nAsc = Asc(.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(nCharCount, 1).Text)
+                                    nLineJoin = nLineJoin + 1
+                                    If nLineCounter > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter - 1, -1).Text, 1)) = 0 Then Continue For
+                                    nCharCount = .TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(-1, -1).Count
+                                    nAsc = Asc(.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(nCharCount, 1).Text)
 
                                     If (nAsc = 13) Or (nAsc = 11) Or (nAsc = 10) Then
                                         nCharCount = nCharCount - 1
@@ -745,15 +760,16 @@ Module COMJB7_TransPPBook
 
                                     If nCharCount > 0 Then
                                         K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
-                                        .TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(1, nCharCount).Copy()
+                                        .TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(1, nCharCount).Copy()
                                         iReturn = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                         If iReturn > 0 Then
-                                            .TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, -1).Characters(1, nCharCount).Paste()
+                                            .TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(1, nCharCount).Paste()
                                             My.Computer.Clipboard.Clear()
                                         Else
                                             GoTo ErrTransBook_Shapes
                                         End If
                                     End If
+                                    nLineJoin = 0
                                 Next nLineCounter
                             Next nParaCols
                         Else
@@ -778,6 +794,8 @@ Module COMJB7_TransPPBook
                 End With
 
 TRANS_CONTINUEP:
+                ' GoTo -1 ends the handling of a notes error, so later errors reach the handler again.
+                On Error GoTo -1
                 On Error GoTo ErrTransBook_Shapes
             End With
         Next i
@@ -870,7 +888,9 @@ ErrTransAutoShape_SmartArt:
                 End If
 
                 If SArtNodesObj(i).Nodes.Count > 0 Then
-                    TransAutoShape_SmartArt_Sub(SArtNodesObj(i).Nodes)
+                    If TransAutoShape_SmartArt_Sub(SArtNodesObj(i).Nodes) = False Then
+                        GoTo ErrTransAutoShape_SmartArt_Sub
+                    End If
                 End If
             Next
         End If
@@ -969,10 +989,10 @@ ErrTransAutoShape_SmartArt_Sub:
                                 iClip = iClip - 1
                             End If
 
-                            If Asc(Mid$(sClip, iClip, 1)) = 10 Then
+                            If iClip > 0 AndAlso Asc(Mid$(sClip, iClip, 1)) = 10 Then
                                 iClip = iClip - 1
                             End If
-                            If Asc(Mid$(sClip, iClip, 1)) = 13 Then
+                            If iClip > 0 AndAlso Asc(Mid$(sClip, iClip, 1)) = 13 Then
                                 iClip = iClip - 1
                             End If
                         End If
@@ -1059,10 +1079,10 @@ ErrTransAutoShape_SubAndTest:
                             iClip = iClip - 1
                         End If
 
-                        If Asc(Mid$(sClip, iClip, 1)) = 10 Then
+                        If iClip > 0 AndAlso Asc(Mid$(sClip, iClip, 1)) = 10 Then
                             iClip = iClip - 1
                         End If
-                        If Asc(Mid$(sClip, iClip, 1)) = 13 Then
+                        If iClip > 0 AndAlso Asc(Mid$(sClip, iClip, 1)) = 13 Then
                             iClip = iClip - 1
                         End If
                     End If
@@ -1087,6 +1107,7 @@ ErrTransAutoShape_SubAndTest:
         Exit Function
 
 ErrTransAutoShape_Sub:
+        TransAutoShape_Sub = False
 
     End Function
 

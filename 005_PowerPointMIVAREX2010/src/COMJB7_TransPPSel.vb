@@ -27,6 +27,7 @@ Module COMJB7_TransPPSel
         Dim bCrEndFound As Boolean
         Dim lClipCharas As Long
         Dim nFontSize As Single
+        Dim nLineJoin As Integer
 
         CompleteDialog = New COMJB7_CompleteDialog
 
@@ -40,18 +41,21 @@ Module COMJB7_TransPPSel
             Exit Function
         End If
 
-        ' The "Get" call on MutexTrans after endsub pairs with this call.
+        ' The "Get" call on MutexTrans after endsub, or on cancel below, pairs with this call.
         nNum = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "MutexTrans", 1000)
 
 
         JSWordAppInitial(L_Select(regDataNew.nCJJC_Sel), 3)
 
         ' Confirmation is asked only when the result goes back into the slide and alerts are on.
-        ' Cancelling returns -1.
+        ' Cancelling closes the engine, releases MutexTrans and returns -1.
         If regDataNew.bSelToClipboard = False Then
             If regDataNew.bDisplayAlert = True Then
                 AssDialog.ShowDialog()
+                AssDialog.Dispose()
                 If gbCanceled = True Then
+                    lClipCharas = JSWordClose(L_Select(regDataNew.nCJJC_Sel))
+                    nNum = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
                     JSVRSelTrans = -1
                     Exit Function
                 End If
@@ -74,7 +78,7 @@ Module COMJB7_TransPPSel
                     ' In clipboard mode the converted text stays on the clipboard and the
                     ' selection is not changed. The returned flag also gates the completion dialog
                     ' below.
-                    bLocaleChanged = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
+                    bLocaleChanged = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4) > 0
                     If bLocaleChanged = True Then
                         GoTo endsub
                     End If
@@ -114,9 +118,16 @@ Module COMJB7_TransPPSel
                             nCount = .TextRange.Paragraphs(nStart).Lines.Count
                             While nCount >= 1
 
-                                nLastCharas = .TextRange.Paragraphs(nStart).Lines(nCount).Characters.Count
+                                ' A line that the frame's width wrapped waits and is sent with the lines
+                                ' after it, up to the break, so a sentence goes whole.
+                                nLineJoin = nLineJoin + 1
+                                If nCount > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextRange.Paragraphs(nStart).Lines(nCount - 1).Text, 1)) = 0 Then
+                                    nCount = nCount - 1
+                                    Continue While
+                                End If
+                                nLastCharas = .TextRange.Paragraphs(nStart).Lines(nCount, nLineJoin).Characters.Count
 
-                                nStartCr = Asc(.TextRange.Paragraphs(nStart).Lines(nCount).Characters(nLastCharas, 1).Text)
+                                nStartCr = Asc(.TextRange.Paragraphs(nStart).Lines(nCount, nLineJoin).Characters(nLastCharas, 1).Text)
                                 ' A trailing CR, vertical tab or LF is left out of the copy so the
                                 ' break survives the paste. For example, "abc" plus Chr(11) has 4
                                 ' characters, so 3 are copied and replaced.
@@ -129,7 +140,7 @@ Module COMJB7_TransPPSel
                                 If nLastCharas > 0 Then
 
                                     nNum = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
-                                    .TextRange.Paragraphs(nStart).Lines(nCount).Characters(1, nLastCharas).Copy()
+                                    .TextRange.Paragraphs(nStart).Lines(nCount, nLineJoin).Characters(1, nLastCharas).Copy()
                                     lClipCharas = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                     ' A count of 0 or less stops conversion at endsub. Lines
                                     ' already pasted stay converted.
@@ -139,20 +150,21 @@ Module COMJB7_TransPPSel
                                         GoTo endsub
                                     End If
 
-                                    .TextRange.Paragraphs(nStart).Lines(nCount).LanguageID = L_Select_LangID(regDataNew.nCJJC_Sel)
+                                    .TextRange.Paragraphs(nStart).Lines(nCount, nLineJoin).LanguageID = L_Select_LangID(regDataNew.nCJJC_Sel)
 
                                     ' Names ending in "3" set the ASCII font; all others set the
                                     ' Far East font.
                                     If Right(L_Select(regDataNew.nCJJC_Sel), 1) = "3" Then
-                                        .TextRange.Paragraphs(nStart).Lines(nCount).Font.NameAscii = L_Select_Font(regDataNew.nCJJC_Sel, 1)
+                                        .TextRange.Paragraphs(nStart).Lines(nCount, nLineJoin).Font.NameAscii = L_Select_Font(regDataNew.nCJJC_Sel, 1)
                                     Else
-                                        .TextRange.Paragraphs(nStart).Lines(nCount).Font.NameFarEast = L_Select_Font(regDataNew.nCJJC_Sel, 1)
+                                        .TextRange.Paragraphs(nStart).Lines(nCount, nLineJoin).Font.NameFarEast = L_Select_Font(regDataNew.nCJJC_Sel, 1)
                                     End If
 
-                                    .TextRange.Paragraphs(nStart).Lines(nCount).Characters(1, nLastCharas).Paste()
+                                    .TextRange.Paragraphs(nStart).Lines(nCount, nLineJoin).Characters(1, nLastCharas).Paste()
                                     My.Computer.Clipboard.Clear()
 
                                 End If
+                                nLineJoin = 0
                                 nCount = nCount - 1
                             End While
                         Next
@@ -176,7 +188,7 @@ Module COMJB7_TransPPSel
                         Else
                             .TextRange.Font.NameFarEast = L_Select_Font(regDataNew.nCJJC_Sel, 1)
                         End If
-                        .TextRange.Text = My.Computer.Clipboard.GetText()
+                        .TextRange.Paste()
                         My.Computer.Clipboard.Clear()
 
                     End If
@@ -188,7 +200,7 @@ Module COMJB7_TransPPSel
         End With
 
 ' Reached on success, on failed conversion and on any runtime error. It always closes the engine
-' and returns 0, so -1 comes only from the early exits.
+' and returns 0, or -1 after a runtime error, as the early exits do.
 endsub:
 
         lClipCharas = JSWordClose(L_Select(regDataNew.nCJJC_Sel))
@@ -197,7 +209,7 @@ endsub:
             CompleteDialog.Show()
         End If
 
-        JSVRSelTrans = 0
+        If Err.Number <> 0 Then JSVRSelTrans = -1 Else JSVRSelTrans = 0
         nNum = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
 
     End Function

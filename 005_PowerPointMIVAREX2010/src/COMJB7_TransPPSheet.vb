@@ -16,6 +16,7 @@ Module COMJB7_TransPPSheet
         Dim CellColumn, CellRow As Integer
         Dim ParagraphLeng, pwk As Integer
         Dim pwk2 As Integer
+        Dim LineJoin As Integer
         Dim Result As Long
         Dim strDllProcID As String
         Dim oSlide As PowerPoint.Slide
@@ -49,6 +50,7 @@ Module COMJB7_TransPPSheet
             ' >>>既存のシートを翻訳する <<<
             If regDataNew.bDisplayAlert = True Then
                 Call CM.ShowDialog()
+                CM.Dispose()
                 ' This is read after the modal dialog closes. When it is set, -1 is returned
                 ' before any shape is touched.
                 If gbCanceled Then
@@ -145,8 +147,8 @@ Module COMJB7_TransPPSheet
                                         Result = TransAutoShape_SmartArt(oShape)
                                         ' Result is a Long, and True converts to -1, so this test
                                         ' passes only when Result is -1. Any other value leaves
-                                        ' the whole slide through TransNextShape rather than
-                                        ' moving on to the next group member.
+                                        ' the rest of the group through TransNextShape and goes
+                                        ' on with the next shape.
                                         If Result = True Then
                                             '翻訳実行
                                         Else
@@ -233,13 +235,16 @@ Module COMJB7_TransPPSheet
                                                     ' backwards. Replacing a line can reflow the rest of
                                                     ' its paragraph and everything after it, but it does
                                                     ' not move the lines still to be done. Lines counts
-                                                    ' wrapped lines as well as manual breaks, so in this
-                                                    ' mode each displayed line is sent on its own.
+                                                    ' wrapped lines as well as manual breaks, so a wrapped
+                                                    ' line waits and is sent with the lines after it, up to
+                                                    ' the break: each sentence goes whole.
                                                     For ParagraphWork = oShape.TextFrame.TextRange.Paragraphs.Count To 1 Step -1
 
                                                         For LineWork = oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines.Count To 1 Step -1
-                                                            pwk2 = oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count()
-                                                            pwk = Asc(oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(pwk2).Text)
+                                                            LineJoin = LineJoin + 1
+                                                            If LineWork > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork - 1).Text, 1)) = 0 Then Continue For
+                                                            pwk2 = oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters.Count()
+                                                            pwk = Asc(oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(pwk2).Text)
                                                             Select Case pwk
                                                                 Case 13, 11, 10
                                                                     ' A trailing paragraph mark (13), line break (11) or
@@ -258,10 +263,10 @@ Module COMJB7_TransPPSheet
 
                                                                 ' Copy and Paste replace only these characters, so
                                                                 ' the break after them stays where it was.
-                                                                oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(1, pwk2).Copy()
+                                                                oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Copy()
                                                                 Result = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                                 If Result > 0 Then
-                                                                    oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(1, pwk2).Paste()
+                                                                    oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Paste()
                                                                     My.Computer.Clipboard.Clear()
                                                                 Else
                                                                     ' When a line fails, the later lines are already
@@ -270,6 +275,7 @@ Module COMJB7_TransPPSheet
                                                                     GoTo TransNext
                                                                 End If
                                                             End If
+                                                            LineJoin = 0
                                                         Next '---LineWork---
 
                                                     Next '---ParagraphWork---
@@ -419,8 +425,8 @@ Module COMJB7_TransPPSheet
                             If .Type = Microsoft.Office.Core.MsoShapeType.msoSmartArt Then
                                 Result = TransAutoShape_SmartArt(oSlide.Shapes(i))
                                 ' As in the group path, only a result of -1 counts as True here.
-                                ' Anything else jumps to TransNextShape, which ends the shape
-                                ' loop.
+                                ' Anything else jumps to TransNextShape, which goes on with
+                                ' the next shape.
                                 If Result = True Then
                                     '翻訳実行
                                 Else
@@ -431,7 +437,7 @@ Module COMJB7_TransPPSheet
                                 If .Type = Microsoft.Office.Core.MsoShapeType.msoChart Then
                                     Result = TransAutoShape_Chart(oSlide.Shapes(i))
                                     ' The same -1 test applies to charts. A failing chart also
-                                    ' ends the shape loop and skips the notes.
+                                    ' goes on with the next shape.
                                     If Result = True Then
                                         '翻訳実行
                                     Else
@@ -505,9 +511,11 @@ Module COMJB7_TransPPSheet
                                                     For ParagraphWork = .TextFrame.TextRange.Paragraphs.Count To 1 Step -1
 
                                                         For LineWork = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines.Count To 1 Step -1
+                                                            LineJoin = LineJoin + 1
+                                                            If LineWork > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork - 1).Text, 1)) = 0 Then Continue For
 
-                                                            pwk2 = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count
-                                                            pwk = Asc(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(pwk2).Text)
+                                                            pwk2 = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters.Count
+                                                            pwk = Asc(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(pwk2).Text)
                                                             Select Case pwk
                                                                 Case 13, 11, 10
                                                                     ' The trailing break is kept out of the range, as in
@@ -522,15 +530,16 @@ Module COMJB7_TransPPSheet
 
                                                                 Result = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
 
-                                                                .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(1, pwk2).Copy()
+                                                                .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Copy()
                                                                 Result = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                                 If Result > 0 Then
-                                                                    .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(1, pwk2).Paste()
+                                                                    .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Paste()
                                                                     My.Computer.Clipboard.Clear()
                                                                 Else
                                                                     GoTo TransNext
                                                                 End If
                                                             End If
+                                                            LineJoin = 0
                                                         Next '---LineWork---
 
                                                     Next '---ParagraphWork---
@@ -706,8 +715,10 @@ Module COMJB7_TransPPSheet
                                                                             ' trailing break left in place.
                                                                             For ParagraphWork = .TextFrame.TextRange.Paragraphs.Count To 1 Step -1
                                                                                 For LineWork = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines.Count To 1 Step -1
-                                                                                    pwk2 = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count()
-                                                                                    pwk = Asc(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(pwk2).Text)
+                                                                                    LineJoin = LineJoin + 1
+                                                                                    If LineWork > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork - 1).Text, 1)) = 0 Then Continue For
+                                                                                    pwk2 = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters.Count()
+                                                                                    pwk = Asc(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(pwk2).Text)
                                                                                     Select Case pwk
                                                                                         Case 13, 11, 10
                                                                                             pwk2 = pwk2 - 1
@@ -717,15 +728,16 @@ Module COMJB7_TransPPSheet
                                                                                     If pwk2 > 0 Then
                                                                                         Result = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
 
-                                                                                        .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(1, pwk2).Copy()
+                                                                                        .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Copy()
                                                                                         Result = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                                                         If Result > 0 Then
-                                                                                            .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(1, pwk2).Paste()
+                                                                                            .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Paste()
                                                                                             My.Computer.Clipboard.Clear()
                                                                                         Else
                                                                                             GoTo TransNext
                                                                                         End If
                                                                                     End If
+                                                                                    LineJoin = 0
                                                                                 Next '---LineWork---
 
                                                                             Next '---ParagraphWork---
@@ -836,6 +848,8 @@ Module COMJB7_TransPPSheet
                     End If
                 End With
             End If
+' Reached by jumps from the SmartArt and chart branches, which go on with the next shape.
+TransNextShape:  '---未処理後の図形へ-----
         Next '---Sheps繰返し-----
 
 ' Reached only by finishing the shape loop. A cancel jumps past it, so the notes stay
@@ -876,8 +890,10 @@ NOSELECTION:
 
                     For ParagraphWork = .TextRange.Paragraphs.Count To 1 Step -1
                         For LineWork = .TextRange.Paragraphs(ParagraphWork).Lines.Count To 1 Step -1
-                            pwk2 = .TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count()
-                            pwk = Asc(.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(pwk2).Text)
+                            LineJoin = LineJoin + 1
+                            If LineWork > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextRange.Paragraphs(ParagraphWork).Lines(LineWork - 1).Text, 1)) = 0 Then Continue For
+                            pwk2 = .TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters.Count()
+                            pwk = Asc(.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(pwk2).Text)
                             Select Case pwk
                                 Case 13, 11, 10
                                     pwk2 = pwk2 - 1
@@ -888,10 +904,10 @@ NOSELECTION:
 
                                 Result = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
 
-                                .TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(1, pwk2).Copy()
+                                .TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Copy()
                                 Result = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                 If Result > 0 Then
-                                    .TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(1, pwk2).Paste()
+                                    .TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Paste()
                                     My.Computer.Clipboard.Clear()
                                 Else
                                     ' A failed notes line ends the run through TransNext. The
@@ -899,6 +915,7 @@ NOSELECTION:
                                     GoTo TransNext
                                 End If
                             End If
+                            LineJoin = 0
                         Next '---LineWork---
                     Next '---ParagraphWork---
                 Else
@@ -932,9 +949,6 @@ TransNotes:
         On Error GoTo TransNext
 
 
-' Reached by jumps from the SmartArt and chart branches. Because it lies after the notes step,
-' those jumps end the shape loop, skip the notes and finish through TransNext, which returns 0.
-TransNextShape:  '---未処理後の図形へ-----
         oSlide = Nothing
 
 ' Several paths reach this point: cancel, a failed translation in any text-frame, table or notes
