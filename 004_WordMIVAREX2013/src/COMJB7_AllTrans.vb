@@ -136,17 +136,17 @@ Partial Module COMJB7_AllTrans
                 If Not regDataNew.bCreateBook Then
                     If regDataNew.bDisplayAlert Then
                         dlgAsset.ShowDialog()
-                        If gbCanceled Then Exit Sub
+                        If gbCanceled Then GoTo AllTransEndProc
                     End If
                 End If
             End If
 
 
-            ' With no open document, the routine beeps and returns before any view setting or
-            ' option is changed.
+            ' With no open document, the routine beeps and releases the engine before any view
+            ' setting or option is changed.
             If oWord.Documents.Count = 0 Then
                 Beep()
-                Exit Sub
+                GoTo AllTransEndProc
             End If
 
             If bBatch = False Then

@@ -105,6 +105,9 @@ Public Class TranslationTests
         Answer(Of COMJB7_AssertDialog)(Sub(f) f.ButtonCancel.PerformClick())
         host.Click("全文")
         Assert.Equal("会議" & vbCr, Para(Doc(host), 1))
+        ' Cancel releases the engine's translation lock.
+        Assert.Equal(0, JSWordKjdllState(L_Select(2), "Set", "MutexTrans", 0))
+        JSWordKjdllState(L_Select(2), "Get", "MutexTrans", 0)
 
         Answer(Of COMJB7_AssertDialog)(Sub(f) f.ButtonOK.PerformClick())
         host.Click("全文")
