@@ -702,9 +702,9 @@ AllTransEndProc:
                 OrgMyRange = WorkMyRange
                 ' Font.Hidden returns -1 when the first character is hidden and &H98967F,
                 ' Word's undefined value, when its formatting is mixed. In either case the
-                ' whole range is deleted and not translated.
+                ' whole range is left as it is and not translated.
                 If WorkMyRange.Characters(1).Font.Hidden = &H98967F Or WorkMyRange.Characters(1).Font.Hidden = -1 Then
-                    WorkMyRange.Delete()
+                    GoTo ATOneNext3
                 End If
 
                 '20161028 下方番地表記指定時はFEのみでも全部翻訳する
@@ -2008,7 +2008,8 @@ SelLangTrans_Exit:
                             Loop
                         Next i_Index
                         'ページ数取得
-                        i = CType(.Headers(HFindex(0)).Range.Information(WdInformation.wdNumberOfPagesInDocument), Int32)
+                        ' The page this section ends on; a next section ending on it is skipped.
+                        i = CType(.Range.Information(WdInformation.wdActiveEndPageNumber), Int32)
                     End If
                 End With
             Next

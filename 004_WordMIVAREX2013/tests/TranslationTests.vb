@@ -126,6 +126,22 @@ Public Class TranslationTests
     End Sub
 
     <Fact>
+    Public Sub ParagraphStartingHiddenIsKept()
+        Dim host = StartInPlace("<document><p><r hidden='1'>注</r>会議</p></document>")
+        host.Click("全文")
+        Assert.Equal("注会議" & vbCr, Para(Doc(host), 1))
+        host.Close()
+    End Sub
+
+    <Fact>
+    Public Sub HeadersOfTheSectionOnTheLastPageAreTranslated()
+        Dim host = StartInPlace("<document><section><header>会議</header><p>a</p></section><section><header>資料</header><p>b</p></section></document>")
+        host.Click("全文")
+        Assert.Equal("资料" & vbCr, Doc(host).Sections(2).Headers(Word.WdHeaderFooterIndex.wdHeaderFooterPrimary).Range.Text)
+        host.Close()
+    End Sub
+
+    <Fact>
     Public Sub AbortFromTheProgressDialogStopsTheRun()
         Dim body As New System.Text.StringBuilder
         For i = 1 To 400
