@@ -587,15 +587,16 @@ AllTransEndProc:
                     'パラグラフにシェイプが含まれている場合は、そのシェイプを消して、コピペで戻して、シェイプのサイズも戻しておく
                     If MyParagraph.Range.InlineShapes.Count > 0 Then
                         For ll = 1 To MyParagraph.Range.InlineShapes.Count
-                            ' Each inline shape is cut and pasted back. Its height and width
-                            ' are read before the cut and set again afterwards, so the paste
-                            ' does not resize it.
+                            ' Each inline shape is cut and pasted back where it was. Its height
+                            ' and width are read before the cut and set again afterwards, so the
+                            ' paste does not resize it.
                             Findshape_Height = MyParagraph.Range.InlineShapes(ll).Height
                             Findshape_Width = MyParagraph.Range.InlineShapes(ll).Width
+                            nCopyStart = MyParagraph.Range.InlineShapes(ll).Range.Start
                             MyParagraph.Range.InlineShapes(ll).Select()
                             oWord.Selection.Cut()
                             MyParagraph.Range.Select()
-                            oWord.Selection.SetRange(MyParagraph.Range.Start + ll - 1, MyParagraph.Range.Start + ll - 1)
+                            oWord.Selection.SetRange(nCopyStart, nCopyStart)
                             oWord.Selection.Paste()
                             MyParagraph.Range.InlineShapes(ll).Height = Findshape_Height
                             MyParagraph.Range.InlineShapes(ll).Width = Findshape_Width

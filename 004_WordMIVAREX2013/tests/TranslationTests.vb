@@ -57,7 +57,7 @@ Public Class TranslationTests
         Assert.Equal("こんにちは" & ChrW(2) & "ありがとう" & vbCr, Para(source, 3))
 
         ' The copy is saved translated: body, heading and table of contents, note, table cells,
-        ' inline chart (kept in its paragraph) and SmartArt, header and footer, text box, groups
+        ' inline chart (kept in its place) and SmartArt, header and footer, text box, groups
         ' within groups, and the canvas's text box paragraph by paragraph.
         Dim saved = New Word.Application().Documents.Open(copy.FullName)
         Assert.Equal("会议" & vbCr, Para(saved, 1))
@@ -69,7 +69,7 @@ Public Class TranslationTests
         Assert.Equal("资料", saved.Content.Footnotes(1).Range.Text)
         Assert.Equal("销售额" & vbCr & ChrW(7), saved.Tables(1).Range.Cells(1).Range.Text)
         Assert.Equal("合计" & vbCr & ChrW(7), saved.Tables(1).Range.Cells(2).Range.Text)
-        Assert.Equal(ChrW(1) & "销售额" & vbCr, Para(saved, 7))
+        Assert.Equal("销售额" & ChrW(1) & vbCr, Para(saved, 7))
         Assert.Equal("销售额", saved.InlineShapes(1).Chart.ChartTitle.Text)
         Assert.Equal("SimSun", saved.InlineShapes(1).Chart.ChartTitle.Format.TextFrame2.TextRange.Font.NameFarEast)
         Assert.Equal("会议", saved.InlineShapes(2).SmartArt.Nodes(1).TextFrame2.TextRange.Text)
