@@ -402,6 +402,7 @@ L0:
             regDataNew.nCJJC_Sel = nCJ_JCSel
             TransMethodBtn.Label = L_Select_Str(nCJ_JCSel)
         End If
+        TransMethodDlg.Dispose()
         TransMethodDlg = Nothing
 L0:
     End Sub
