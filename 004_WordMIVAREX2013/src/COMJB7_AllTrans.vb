@@ -136,17 +136,17 @@ Partial Module COMJB7_AllTrans
                 If Not regDataNew.bCreateBook Then
                     If regDataNew.bDisplayAlert Then
                         dlgAsset.ShowDialog()
-                        If gbCanceled Then Exit Sub
+                        If gbCanceled Then GoTo AllTransEndProc
                     End If
                 End If
             End If
 
 
-            ' With no open document, the routine beeps and returns before any view setting or
-            ' option is changed.
+            ' With no open document, the routine beeps and releases the engine before any view
+            ' setting or option is changed.
             If oWord.Documents.Count = 0 Then
                 Beep()
-                Exit Sub
+                GoTo AllTransEndProc
             End If
 
             If bBatch = False Then
@@ -587,15 +587,16 @@ AllTransEndProc:
                     'パラグラフにシェイプが含まれている場合は、そのシェイプを消して、コピペで戻して、シェイプのサイズも戻しておく
                     If MyParagraph.Range.InlineShapes.Count > 0 Then
                         For ll = 1 To MyParagraph.Range.InlineShapes.Count
-                            ' Each inline shape is cut and pasted back. Its height and width
-                            ' are read before the cut and set again afterwards, so the paste
-                            ' does not resize it.
+                            ' Each inline shape is cut and pasted back where it was. Its height
+                            ' and width are read before the cut and set again afterwards, so the
+                            ' paste does not resize it.
                             Findshape_Height = MyParagraph.Range.InlineShapes(ll).Height
                             Findshape_Width = MyParagraph.Range.InlineShapes(ll).Width
+                            nCopyStart = MyParagraph.Range.InlineShapes(ll).Range.Start
                             MyParagraph.Range.InlineShapes(ll).Select()
                             oWord.Selection.Cut()
                             MyParagraph.Range.Select()
-                            oWord.Selection.SetRange(MyParagraph.Range.Start + ll - 1, MyParagraph.Range.Start + ll - 1)
+                            oWord.Selection.SetRange(nCopyStart, nCopyStart)
                             oWord.Selection.Paste()
                             MyParagraph.Range.InlineShapes(ll).Height = Findshape_Height
                             MyParagraph.Range.InlineShapes(ll).Width = Findshape_Width
@@ -702,9 +703,9 @@ AllTransEndProc:
                 OrgMyRange = WorkMyRange
                 ' Font.Hidden returns -1 when the first character is hidden and &H98967F,
                 ' Word's undefined value, when its formatting is mixed. In either case the
-                ' whole range is deleted and not translated.
+                ' whole range is left as it is and not translated.
                 If WorkMyRange.Characters(1).Font.Hidden = &H98967F Or WorkMyRange.Characters(1).Font.Hidden = -1 Then
-                    WorkMyRange.Delete()
+                    GoTo ATOneNext3
                 End If
 
                 '20161028 下方番地表記指定時はFEのみでも全部翻訳する
@@ -2008,7 +2009,8 @@ SelLangTrans_Exit:
                             Loop
                         Next i_Index
                         'ページ数取得
-                        i = CType(.Headers(HFindex(0)).Range.Information(WdInformation.wdNumberOfPagesInDocument), Int32)
+                        ' The page this section ends on; a next section ending on it is skipped.
+                        i = CType(.Range.Information(WdInformation.wdActiveEndPageNumber), Int32)
                     End If
                 End With
             Next

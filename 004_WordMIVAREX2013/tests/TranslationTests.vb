@@ -57,7 +57,7 @@ Public Class TranslationTests
         Assert.Equal("こんにちは" & ChrW(2) & "ありがとう" & vbCr, Para(source, 3))
 
         ' The copy is saved translated: body, heading and table of contents, note, table cells,
-        ' inline chart (kept in its paragraph) and SmartArt, header and footer, text box, groups
+        ' inline chart (kept in its place) and SmartArt, header and footer, text box, groups
         ' within groups, and the canvas's text box paragraph by paragraph.
         Dim saved = New Word.Application().Documents.Open(copy.FullName)
         Assert.Equal("会议" & vbCr, Para(saved, 1))
@@ -69,7 +69,7 @@ Public Class TranslationTests
         Assert.Equal("资料", saved.Content.Footnotes(1).Range.Text)
         Assert.Equal("销售额" & vbCr & ChrW(7), saved.Tables(1).Range.Cells(1).Range.Text)
         Assert.Equal("合计" & vbCr & ChrW(7), saved.Tables(1).Range.Cells(2).Range.Text)
-        Assert.Equal(ChrW(1) & "销售额" & vbCr, Para(saved, 7))
+        Assert.Equal("销售额" & ChrW(1) & vbCr, Para(saved, 7))
         Assert.Equal("销售额", saved.InlineShapes(1).Chart.ChartTitle.Text)
         Assert.Equal("SimSun", saved.InlineShapes(1).Chart.ChartTitle.Format.TextFrame2.TextRange.Font.NameFarEast)
         Assert.Equal("会议", saved.InlineShapes(2).SmartArt.Nodes(1).TextFrame2.TextRange.Text)
@@ -105,6 +105,9 @@ Public Class TranslationTests
         Answer(Of COMJB7_AssertDialog)(Sub(f) f.ButtonCancel.PerformClick())
         host.Click("全文")
         Assert.Equal("会議" & vbCr, Para(Doc(host), 1))
+        ' Cancel releases the engine's translation lock.
+        Assert.Equal(0, JSWordKjdllState(L_Select(2), "Set", "MutexTrans", 0))
+        JSWordKjdllState(L_Select(2), "Get", "MutexTrans", 0)
 
         Answer(Of COMJB7_AssertDialog)(Sub(f) f.ButtonOK.PerformClick())
         host.Click("全文")
@@ -119,6 +122,22 @@ Public Class TranslationTests
         host.Click("全文")
         Assert.Equal("会议" & vbCr, Para(Doc(host), 1))
         Assert.Equal("会議" & vbCr, Para(Doc(host), 2))
+        host.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ParagraphStartingHiddenIsKept()
+        Dim host = StartInPlace("<document><p><r hidden='1'>注</r>会議</p></document>")
+        host.Click("全文")
+        Assert.Equal("注会議" & vbCr, Para(Doc(host), 1))
+        host.Close()
+    End Sub
+
+    <Fact>
+    Public Sub HeadersOfTheSectionOnTheLastPageAreTranslated()
+        Dim host = StartInPlace("<document><section><header>会議</header><p>a</p></section><section><header>資料</header><p>b</p></section></document>")
+        host.Click("全文")
+        Assert.Equal("资料" & vbCr, Doc(host).Sections(2).Headers(Word.WdHeaderFooterIndex.wdHeaderFooterPrimary).Range.Text)
         host.Close()
     End Sub
 
