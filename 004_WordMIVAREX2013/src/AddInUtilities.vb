@@ -26,50 +26,47 @@ Public Class AddInUtilities
         ' JBeiJing7のHWNDの取得
         lRes = COMJB7_Lib.JL4RegReadLong("TransPHWND", COMJB7_AllTrans.p_hWnd, -2147483647L, "Software\Quatevel\jBeijing7\WORD")
 
-        ' Set only for the span of this run and cleared at its end, also when a step throws
-        ' (TransRes then stays unwritten).
+        ' Set only for the span of this run and cleared at the end; an exception before then
+        ' leaves it True and TransRes unwritten.
         COMJB7_AllTrans.bBatch = True
 
-        Try
-            ' 変換元ファイルOpen
-            Call COMJB7_Lib.oWord.Documents.Open(sFromFile)
-            ' Turns off Word alerts so SaveAs runs without a dialog; they are restored right after.
-            COMJB7_Lib.oWord.Application.DisplayAlerts = _
-                Microsoft.Office.Interop.Word.WdAlertLevel.wdAlertsNone
+        ' 変換元ファイルOpen
+        Call COMJB7_Lib.oWord.Documents.Open(sFromFile)
+        ' Turns off Word alerts so SaveAs runs without a dialog; they are restored right after.
+        COMJB7_Lib.oWord.Application.DisplayAlerts = _
+            Microsoft.Office.Interop.Word.WdAlertLevel.wdAlertsNone
 
-            ' 変換先テキスト作成
-            Call COMJB7_Lib.oWord.ActiveDocument.SaveAs(sToFile)
-            COMJB7_Lib.oWord.Application.DisplayAlerts = _
-                Microsoft.Office.Interop.Word.WdAlertLevel.wdAlertsAll
+        ' 変換先テキスト作成
+        Call COMJB7_Lib.oWord.ActiveDocument.SaveAs(sToFile)
+        COMJB7_Lib.oWord.Application.DisplayAlerts = _
+            Microsoft.Office.Interop.Word.WdAlertLevel.wdAlertsAll
 
-            ' 選択設定
-            Select Case sTemp
-                ' Any value other than "0" to "3" leaves the previous direction in place.
-                Case "0"
-                    COMJB7_Lib.nCJ_JCSel = 2
-                    COMJB7_Lib.regDataNew.nCJJC_Sel = COMJB7_Lib.nCJ_JCSel
-                Case "1"
-                    COMJB7_Lib.nCJ_JCSel = 4
-                    COMJB7_Lib.regDataNew.nCJJC_Sel = COMJB7_Lib.nCJ_JCSel
-                Case "2"
-                    COMJB7_Lib.nCJ_JCSel = 1
-                    COMJB7_Lib.regDataNew.nCJJC_Sel = COMJB7_Lib.nCJ_JCSel
-                Case "3"
-                    COMJB7_Lib.nCJ_JCSel = 3
-                    COMJB7_Lib.regDataNew.nCJJC_Sel = COMJB7_Lib.nCJ_JCSel
-            End Select
+        ' 選択設定
+        Select Case sTemp
+            ' Any value other than "0" to "3" leaves the previous direction in place.
+            Case "0"
+                COMJB7_Lib.nCJ_JCSel = 2
+                COMJB7_Lib.regDataNew.nCJJC_Sel = COMJB7_Lib.nCJ_JCSel
+            Case "1"
+                COMJB7_Lib.nCJ_JCSel = 4
+                COMJB7_Lib.regDataNew.nCJJC_Sel = COMJB7_Lib.nCJ_JCSel
+            Case "2"
+                COMJB7_Lib.nCJ_JCSel = 1
+                COMJB7_Lib.regDataNew.nCJJC_Sel = COMJB7_Lib.nCJ_JCSel
+            Case "3"
+                COMJB7_Lib.nCJ_JCSel = 3
+                COMJB7_Lib.regDataNew.nCJJC_Sel = COMJB7_Lib.nCJ_JCSel
+        End Select
 
-            ' 実行
-            COMJB7_AllTrans.Main()
+        ' 実行
+        COMJB7_AllTrans.Main()
 
-            ' データ保存
-            COMJB7_Lib.oWord.ActiveDocument.Save()
+        ' データ保存
+        COMJB7_Lib.oWord.ActiveDocument.Save()
 
-            ' 結果の返し
-            lRes = COMJB7_Lib.JL4RegWriteString("TransRes", "OK", -2147483647L, "Software\Quatevel\jBeijing7\WORD")
-        Finally
-            COMJB7_AllTrans.bBatch = False
-        End Try
+        ' 結果の返し
+        lRes = COMJB7_Lib.JL4RegWriteString("TransRes", "OK", -2147483647L, "Software\Quatevel\jBeijing7\WORD")
 
+        COMJB7_AllTrans.bBatch = False
     End Sub
 End Class
