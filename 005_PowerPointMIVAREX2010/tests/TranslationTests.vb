@@ -76,6 +76,19 @@ Public Class TranslationTests
     End Sub
 
     <Fact>
+    Public Sub NotesPagesWithoutTextPlaceholderStillReleaseTheEngine()
+        Dim host = InPlace(PRES)
+        For Each slide As PowerPoint.Slide In Active(host).Slides
+            slide.NotesPage.Shapes.List.RemoveAt(1)
+        Next
+        host.Click("プレゼンテーション")
+        Assert.Equal("翻译", Text(Active(host).Slides(2), "T2").Text)
+        Assert.Equal(0, JSWordKjdllState("51", "Set", "MutexTrans", 0))
+        JSWordKjdllState("51", "Get", "MutexTrans", 0)
+        host.Close()
+    End Sub
+
+    <Fact>
     Public Sub GroupsAreUngroupedAndTheirShapesTranslated()
         Dim host = InPlace("<presentation><slide><shape type=""msoGroup"" name=""G"">" &
             "<shape type=""msoTextBox"" name=""A""><p>資料</p></shape>" &
