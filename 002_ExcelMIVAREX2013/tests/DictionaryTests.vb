@@ -141,4 +141,21 @@ Public Class DictionaryTests
         host.Close()
     End Sub
 
+    <Fact>
+    Public Sub JobsEndQuietlyWithoutTheServer()
+        Dim host = Start("<sheet name=""Sheet1""><cell r=""A1"">稟議</cell><cell r=""B1"">签呈</cell></sheet>")
+        host.Select("A1:B1")
+        Dim server = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ThisAddIn).Assembly.Location), "ExcelTMIP1.dll")
+        IO.File.Move(server, server & ".off")
+        Try
+            MIVAREX_ImportTMDic.RunImport(0)
+            MIVAREX_ImportUserDic.Handler()
+            MIVAREX_ExportUserDic.Handler_4()
+            MIVAREX_ExportTMDic.RunExport(0)
+        Finally
+            IO.File.Move(server & ".off", server)
+        End Try
+        host.Close()
+    End Sub
+
 End Class
