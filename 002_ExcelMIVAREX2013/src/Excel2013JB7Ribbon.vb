@@ -408,9 +408,8 @@ ErrorHandle:
         regDataNew.nCJJC_Sel = nCJ_JCSel
         TransMethodBtn.Label = L_Select_Str(nCJ_JCSel)
 
-        ' &H80000001 is HKEY_CURRENT_USER. Written last, so the flag is set only when the whole
-        ' setup above ran without error.
-        Call JL4RegWriteString("TransPreParations", "GO", &H80000001, "Software\Quatevel\jBeijing7\EXCEL")
+        ' Written last, so the flag is set only when the whole setup above ran without error.
+        Call JL4RegWriteString("TransPreParations", "GO", HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7\EXCEL")
         ' Keeps the success path out of the empty error handler.
         Exit Sub
 

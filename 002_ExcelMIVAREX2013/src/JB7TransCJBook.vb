@@ -293,9 +293,8 @@ Module JB7TransCJBook
                     Return -1
                 End If
             Else
-                ' &H80000001 is HKEY_CURRENT_USER; a "STOP" value ends this sheet with a return
-                ' value of 0.
-                RetVal = JL4RegReadString("FileTransGoSetting", strscript, &H80000001, "Software\Quatevel\jBeijing7")
+                ' A "STOP" value ends this sheet with a return value of 0.
+                RetVal = JL4RegReadString("FileTransGoSetting", strscript, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
                 If strscript = "STOP" Then
                     Exit Function
                 End If
