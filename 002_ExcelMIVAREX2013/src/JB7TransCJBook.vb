@@ -47,9 +47,9 @@ Module JB7TransCJBook
         Dim target_array(260) As String
         Dim source_array(260) As String
         Dim dlg As New COMJB7_TransKeikaDlg
-        Dim dlg1 As COMJB7_AssertDialog
+        Dim assertDlg As COMJB7_AssertDialog
 
-        dlg1 = New COMJB7_AssertDialog
+        assertDlg = New COMJB7_AssertDialog
         '一時シート削除
         Try
             ' Alerts are off so Delete does not ask for confirmation; if the sheet does not exist
@@ -149,7 +149,7 @@ Module JB7TransCJBook
                     Exit Sub
                 End Try
             ElseIf regDataNew.bDisplayAlert Then
-                dlg1.ShowDialog()
+                assertDlg.ShowDialog()
                 If gbCanceled = True Then
                     RetVal = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
                     Exit Sub

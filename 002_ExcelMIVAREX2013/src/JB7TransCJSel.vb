@@ -3,13 +3,13 @@ Imports Excel = Microsoft.Office.Interop.Excel
 Partial Module JB7TransCJSel
     Public Sub Handler()
 
-        Dim dlg1 As COMJB7_AssertDialog
-        Dim dlg2 As COMJB7_CompleteDialog
+        Dim assertDlg As COMJB7_AssertDialog
+        Dim completeDlg As COMJB7_CompleteDialog
         Dim RetVal As Long
 
         '画面表示設定
-        dlg2 = New COMJB7_CompleteDialog
-        dlg1 = New COMJB7_AssertDialog
+        completeDlg = New COMJB7_CompleteDialog
+        assertDlg = New COMJB7_AssertDialog
 
         ' Errors are ignored, so JSWordClose and the closing MutexTrans call always run.
         On Error Resume Next
@@ -28,12 +28,12 @@ Partial Module JB7TransCJSel
             ' The completion dialog is shown only when the hidden-sheet translation returns 0.
             If TransJESelWithHiddenSheet() = 0 Then
                 If regDataNew.bDisplayCompleteMessage Then
-                    dlg2.ShowDialog()
+                    completeDlg.ShowDialog()
                 End If
             End If
         Else
             If regDataNew.bDisplayAlert Then
-                dlg1.ShowDialog()
+                assertDlg.ShowDialog()
                 If gbCanceled = True Then
                     GoTo BADEXIT
                 End If
@@ -101,8 +101,8 @@ BADEXIT:
     Public Function JESelTransOnly() As Integer
 
         Dim oSheet As Excel.Worksheet
-        Dim dlg2 As COMJB7_CompleteDialog
-        Dim dlg3 As New COMJB7_TransKeikaDlg
+        Dim completeDlg As COMJB7_CompleteDialog
+        Dim dlg As New COMJB7_TransKeikaDlg
         Dim oSelectRange As Excel.Range
         Dim oRange As Excel.Range
 
@@ -115,7 +115,7 @@ BADEXIT:
         Dim RangeFlg As Boolean
 
 
-        dlg2 = New COMJB7_CompleteDialog
+        completeDlg = New COMJB7_CompleteDialog
 
         oSheet = CType(oExcel.ActiveSheet(), Excel.Worksheet)
 
@@ -134,7 +134,7 @@ BADEXIT:
         sCurRow = oSelectRange.Count
 
 
-        dlg3.Show()
+        dlg.Show()
 
         ' The clipboard is cleared once here, not before each cell as in book mode.
         strS = JSWordClipErase()
@@ -151,7 +151,7 @@ BADEXIT:
                     oRange.Show()
                     ' 中断ボタンのクリックチェック
                     System.Windows.Forms.Application.DoEvents()
-                    If dlg3.bSelTransFlag Then
+                    If dlg.bSelTransFlag Then
                         Exit For
                     End If
                     '非表示領域を除外する
@@ -202,7 +202,7 @@ BADEXIT:
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "Excel アドイン")
         End Try
 
-        dlg3.Atoshimatu()
+        dlg.Atoshimatu()
 
         ' Returns 0 after a cancel or an engine failure too; only an oversized selection gives -1.
         JESelTransOnly = 0

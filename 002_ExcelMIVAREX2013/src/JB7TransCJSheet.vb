@@ -14,7 +14,7 @@ Module JB7TransCJSheet
         Dim ResultNum As Long
         Dim bRet As Boolean
         Dim dlg As COMJB7_TransKeikaDlg
-        Dim dlg1 As COMJB7_AssertDialog
+        Dim assertDlg As COMJB7_AssertDialog
 
         If oExcel.Workbooks.Count = 0 Then
             MsgBox(MSG_NOSHEET2, MsgBoxStyle.Critical, MSG_OB_TITLE)
@@ -39,8 +39,8 @@ Module JB7TransCJSheet
             oSheet.Copy(After:=oSheet)
             oSheet = CType(oExcel.ActiveSheet(), Excel.Worksheet)
         ElseIf regDataNew.bDisplayAlert Then
-            dlg1 = New COMJB7_AssertDialog
-            dlg1.ShowDialog()
+            assertDlg = New COMJB7_AssertDialog
+            assertDlg.ShowDialog()
             If gbCanceled = True Then
                 Exit Sub
             End If
