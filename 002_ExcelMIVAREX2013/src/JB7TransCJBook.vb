@@ -173,9 +173,8 @@ Module JB7TransCJBook
                 oSheetNew.Activate()
                 oSheetNew.Cells.Select()
                 If CanTranslate() Then
-                    Dim oRange As Excel.Range = oSheetNew.UsedRange
                     ' Counts UsedRange cells only, which matches what JESelTransBook walks.
-                    iProgressEnd += oRange.Count
+                    iProgressEnd += oSheetNew.UsedRange.Count
                 End If
             Catch ex As Exception
 
