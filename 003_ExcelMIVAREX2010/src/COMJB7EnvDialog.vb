@@ -531,7 +531,7 @@ Public Class COMJB7EnvDialog
         ' フォント選択禁止
         If FontListBox1.Items.Count > 0 Then
             ' An empty stored name picks the first installed candidate and stores it.
-            If CStr(regDataNew.szSJISFont) = "" Then
+            If regDataNew.szSJISFont = "" Then
                 FontListBox1.SelectedIndex = 0
                 regDataNew.szSJISFont = FontListBox1.Text
             Else
@@ -541,7 +541,7 @@ Public Class COMJB7EnvDialog
                 ' stored name must match exactly to be kept.
                 For nLoop = 0 To (FontListBox1.Items.Count - 1)
                     FontListBox1.SelectedIndex = nLoop
-                    If CStr(FontListBox1.Text) = regDataNew.szSJISFont Then
+                    If FontListBox1.Text = regDataNew.szSJISFont Then
                         boolFind = True
                         Exit For
                     End If
@@ -569,7 +569,7 @@ Public Class COMJB7EnvDialog
         If ((UseLanguage = 2) Or (UseLanguage = 3) Or (UseLanguage = 6) Or (UseLanguage = 7) Or (UseLanguage = 10) Or (UseLanguage = 11) Or (UseLanguage = 14) Or (UseLanguage = 15) Or (UseLanguage = 16) Or (UseLanguage = 17)) Then ' フォント選択禁止
             GroupBox6.Enabled = True
             If FontListBox2.Items.Count > 0 Then
-                If CStr(regDataNew.szGBFont) = "" Then
+                If regDataNew.szGBFont = "" Then
                     FontListBox2.SelectedIndex = 0
                     regDataNew.szGBFont = FontListBox2.Text
                 Else
@@ -577,7 +577,7 @@ Public Class COMJB7EnvDialog
                     boolFind = False
                     For nLoop = 0 To (FontListBox2.Items.Count - 1)
                         FontListBox2.SelectedIndex = nLoop
-                        If CStr(FontListBox2.Text) = regDataNew.szGBFont Then
+                        If FontListBox2.Text = regDataNew.szGBFont Then
                             boolFind = True
                             Exit For
                         End If
@@ -608,7 +608,7 @@ Public Class COMJB7EnvDialog
         If ((UseLanguage = 4) Or (UseLanguage = 5) Or (UseLanguage = 6) Or (UseLanguage = 7) Or (UseLanguage = 12) Or (UseLanguage = 13) Or (UseLanguage = 14) Or (UseLanguage = 15)) Then ' フォント選択禁止
             GroupBox7.Enabled = True
             If FontListBox3.Items.Count > 0 Then
-                If CStr(regDataNew.szBIG5Font) = "" Then
+                If regDataNew.szBIG5Font = "" Then
                     FontListBox3.SelectedIndex = 0
                     regDataNew.szBIG5Font = FontListBox3.Text
                 Else
@@ -616,7 +616,7 @@ Public Class COMJB7EnvDialog
                     boolFind = False
                     For nLoop = 0 To (FontListBox3.Items.Count - 1)
                         FontListBox3.SelectedIndex = nLoop
-                        If CStr(FontListBox3.Text) = regDataNew.szBIG5Font Then
+                        If FontListBox3.Text = regDataNew.szBIG5Font Then
                             boolFind = True
                             Exit For
                         End If
@@ -644,7 +644,7 @@ Public Class COMJB7EnvDialog
         If ((UseLanguage = 8) Or (UseLanguage = 9) Or (UseLanguage = 10) Or (UseLanguage = 11) Or (UseLanguage = 12) Or (UseLanguage = 13) Or (UseLanguage = 14) Or (UseLanguage = 15) Or (UseLanguage = 16) Or (UseLanguage = 17)) Then ' フォント選択禁止
             GroupBox8.Enabled = True
             If FontListBox4.Items.Count > 0 Then
-                If CStr(regDataNew.szKoreanFont) = "" Then
+                If regDataNew.szKoreanFont = "" Then
                     FontListBox4.SelectedIndex = 0
                     regDataNew.szKoreanFont = FontListBox4.Text
                 Else
@@ -652,7 +652,7 @@ Public Class COMJB7EnvDialog
                     boolFind = False
                     For nLoop = 0 To (FontListBox4.Items.Count - 1)
                         FontListBox4.SelectedIndex = nLoop
-                        If CStr(FontListBox4.Text) = regDataNew.szKoreanFont Then
+                        If FontListBox4.Text = regDataNew.szKoreanFont Then
                             boolFind = True
                             Exit For
                         End If
@@ -679,7 +679,7 @@ Public Class COMJB7EnvDialog
         If ((UseLanguage = 1) Or (UseLanguage = 3) Or (UseLanguage = 5) Or (UseLanguage = 7) Or (UseLanguage = 9) Or (UseLanguage = 11) Or (UseLanguage = 13) Or (UseLanguage = 15) Or (UseLanguage = 17)) Then ' フォント選択禁止
             GroupBox5.Enabled = True
             If FontListBox5.Items.Count > 0 Then
-                If CStr(regDataNew.szEnglishFont) = "" Then
+                If regDataNew.szEnglishFont = "" Then
                     FontListBox5.SelectedIndex = 0
                     regDataNew.szEnglishFont = FontListBox5.Text
                 Else
@@ -687,7 +687,7 @@ Public Class COMJB7EnvDialog
                     boolFind = False
                     For nLoop = 0 To (FontListBox5.Items.Count - 1)
                         FontListBox5.SelectedIndex = nLoop
-                        If CStr(FontListBox5.Text) = regDataNew.szEnglishFont Then
+                        If FontListBox5.Text = regDataNew.szEnglishFont Then
                             boolFind = True
                             Exit For
                         End If

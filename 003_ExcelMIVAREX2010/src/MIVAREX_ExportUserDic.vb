@@ -30,7 +30,7 @@ Module MIVAREX_ExportUserDic
             Do
                 ' n counts rows across all sheets, and prow is the row within the current sheet.
                 ' For example, n = 65,537 gives row 1 of the next sheet.
-                prow = (CInt(n) - 1) Mod 65536 + 1
+                prow = (n - 1) Mod 65536 + 1
                 ' Counting stops at the first row whose four columns are all empty.
                 If sheet.Cells(prow, 1).Value = Nothing And sheet.Cells(prow, 2).Value = Nothing And sheet.Cells(prow, 3).Value = Nothing And sheet.Cells(prow, 4).Value = Nothing Then Exit Do
                 If prow = 65536 Then
@@ -40,10 +40,10 @@ Module MIVAREX_ExportUserDic
                     sheet = oExcel.ActiveWorkbook.Sheets(idx)
                     CType(sheet, Excel._Worksheet).Activate()
                 End If
-                n = CInt(n) + 1
+                n = n + 1
             Loop
             ' n has moved one past the last filled row, so St_row is the number of rows to export.
-            St_row = CInt(n) - 1
+            St_row = n - 1
             pcol = dic.SetExportUserDicRange(St_row, YomiN, YomiTangoN)
             If pcol >= 0 Then
                 ' YomiN picks the column layout. When set, the four arguments come from columns
@@ -63,7 +63,7 @@ Module MIVAREX_ExportUserDic
                 idx = firstIdx
                 sheet = oExcel.ActiveWorkbook.Sheets(idx)
                 For n = 1 To St_row
-                    prow = (CInt(n) - 1) Mod 65536 + 1
+                    prow = (n - 1) Mod 65536 + 1
                     yomi2 = sheet.Cells(prow, yomicol2).Value
                     tango2 = sheet.Cells(prow, tangocol2).Value
                     yomi = sheet.Cells(prow, yomicol).Value
@@ -114,7 +114,7 @@ Err:
             n = 1
             idx = firstIdx
             Do
-                prow = (CInt(n) - 1) Mod 65536 + 1
+                prow = (n - 1) Mod 65536 + 1
                 ' Only columns 1 and 2 decide where counting stops.
                 If sheet.Cells(prow, 1).Value = Nothing And sheet.Cells(prow, 2).Value = Nothing Then Exit Do
                 If prow = 65536 Then
@@ -123,9 +123,9 @@ Err:
                     sheet = oExcel.ActiveWorkbook.Sheets(idx)
                     CType(sheet, Excel._Worksheet).Activate()
                 End If
-                n = CInt(n) + 1
+                n = n + 1
             Loop
-            St_row = CInt(n) - 1
+            St_row = n - 1
             pcol = dic.SetExportUserDicRange(St_row, YomiN, YomiTangoN)
             If pcol >= 0 Then
                 ' YomiN swaps which column feeds each argument and also changes the fixed
@@ -145,7 +145,7 @@ Err:
                 idx = firstIdx
                 sheet = oExcel.ActiveWorkbook.Sheets(idx)
                 For n = 1 To St_row
-                    prow = (CInt(n) - 1) Mod 65536 + 1
+                    prow = (n - 1) Mod 65536 + 1
                     yomi = sheet.Cells(prow, tangocol).Value
                     tango = sheet.Cells(prow, yomicol).Value
                     If (yomi = "" And bunrui = "" And tango = "" And hinshi = "") Then Exit For

@@ -11,13 +11,13 @@ Partial Module MIVAREX_ExportTMDic
         Dim strActSht As String
 
         ''エラーが発生している対訳シートを選択
-        strActWkN = CStr(oExcel.ActiveWorkbook.Name)
+        strActWkN = oExcel.ActiveWorkbook.Name
         strActSht = CStr(oExcel.ActiveSheet.Name)
 
         If bFirstSW = True Then
             oExcel.Workbooks.Add()
 
-            strEMWorkBookName = CStr(oExcel.ActiveWorkbook.Name)
+            strEMWorkBookName = oExcel.ActiveWorkbook.Name
             oErrShtE = oExcel.ActiveWorkbook.Worksheets.Item(1)
             oErrShtE.Activate()
             oErrShtE.Name = "翻訳メモリ辞書一括登録エラーメッセージ"
