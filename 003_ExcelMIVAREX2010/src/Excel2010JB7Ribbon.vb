@@ -583,7 +583,7 @@ EndSub:
         regDataNew.nCJJC_Sel = nCJ_JCSel
         TransMethodBtn.Label = L_Select_Str(nCJ_JCSel)
         '**** Registry Avidence for Setup Only ********
-        JL4RegWriteString("TransPreParations", "GO", &H80000001, "Software\Quatevel\jBeijing7\EXCEL")
+        JL4RegWriteString("TransPreParations", "GO", HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7\EXCEL")
         Exit Sub
 EndSub:
     End Sub
