@@ -47,9 +47,9 @@ Module JB7TransCJBook
         Dim target_array(260) As String
         Dim source_array(260) As String
         Dim dlg As New COMJB7_TransKeikaDlg
-        Dim dlg1 As COMJB7_AssertDialog
+        Dim assertDlg As COMJB7_AssertDialog
 
-        dlg1 = New COMJB7_AssertDialog
+        assertDlg = New COMJB7_AssertDialog
         '一時シート削除
         Try
             ' Alerts are off so Delete does not ask for confirmation; if the sheet does not exist
@@ -149,7 +149,7 @@ Module JB7TransCJBook
                     Exit Sub
                 End Try
             ElseIf regDataNew.bDisplayAlert Then
-                dlg1.ShowDialog()
+                assertDlg.ShowDialog()
                 If gbCanceled = True Then
                     RetVal = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
                     Exit Sub
@@ -173,9 +173,8 @@ Module JB7TransCJBook
                 oSheetNew.Activate()
                 oSheetNew.Cells.Select()
                 If CanTranslate() Then
-                    Dim oRange As Excel.Range = oSheetNew.UsedRange
                     ' Counts UsedRange cells only, which matches what JESelTransBook walks.
-                    iProgressEnd += oRange.Count
+                    iProgressEnd += oSheetNew.UsedRange.Count
                 End If
             Catch ex As Exception
 
@@ -293,9 +292,8 @@ Module JB7TransCJBook
                     Return -1
                 End If
             Else
-                ' &H80000001 is HKEY_CURRENT_USER; a "STOP" value ends this sheet with a return
-                ' value of 0.
-                RetVal = JL4RegReadString("FileTransGoSetting", strscript, &H80000001, "Software\Quatevel\jBeijing7")
+                ' A "STOP" value ends this sheet with a return value of 0.
+                RetVal = JL4RegReadString("FileTransGoSetting", strscript, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
                 If strscript = "STOP" Then
                     Exit Function
                 End If
