@@ -204,7 +204,7 @@ Partial Module COMJB7_AllTrans
                 ' OFF_MESS_PROGRESS_MAX and OFF_MESS_PROGRESS_POS. For example, 40 paragraphs,
                 ' 2 tables and 3 shapes give a maximum of 45. NowPostion then grows by one for
                 ' each paragraph, table and top-level shape.
-                Call PostMessage(p_hWnd, WM_USER + 30, 1, lngParaCount + nDocTableCount + nDocShapesCount)
+                Call PostMessage(p_hWnd, WM_USER + 30, OFF_MESS_PROGRESS_MAX, lngParaCount + nDocTableCount + nDocShapesCount)
             End If
 
             '파라그라프에 대한 번역처리 시작
@@ -227,7 +227,7 @@ Partial Module COMJB7_AllTrans
                     If Go_Or_Stop = "STOP" Then
                         GoTo AllTransTrans_End
                     Else
-                        Call PostMessage(p_hWnd, WM_USER + 30, 2, NowPostion)
+                        Call PostMessage(p_hWnd, WM_USER + 30, OFF_MESS_PROGRESS_POS, NowPostion)
                     End If
                 Else
                     System.Windows.Forms.Application.DoEvents()
@@ -2074,7 +2074,7 @@ TransHeaderFooter_Exit:
                     If Go_Or_Stop = "STOP" Then
                         GoTo TransShapes_Err
                     Else
-                        Call PostMessage(p_hWnd, WM_USER + 30, 2, NowPostion)
+                        Call PostMessage(p_hWnd, WM_USER + 30, OFF_MESS_PROGRESS_POS, NowPostion)
                     End If
                 Else
                     System.Windows.Forms.Application.DoEvents()
@@ -2157,7 +2157,7 @@ TransShapes_Exit:
                 If Go_Or_Stop = "STOP" Then
                     GoTo TransAutoShape_Chart_Err
                 Else
-                    Call PostMessage(p_hWnd, WM_USER + 30, 2, NowPostion)
+                    Call PostMessage(p_hWnd, WM_USER + 30, OFF_MESS_PROGRESS_POS, NowPostion)
                 End If
             End If
 
@@ -2251,7 +2251,7 @@ TransAutoShape_Chart_Sub_Error:
                 If Go_Or_Stop = "STOP" Then
                     GoTo TransAutoShape_SmartArt_Err
                 Else
-                    Call PostMessage(p_hWnd, WM_USER + 30, 2, NowPostion)
+                    Call PostMessage(p_hWnd, WM_USER + 30, OFF_MESS_PROGRESS_POS, NowPostion)
                 End If
             End If
 
@@ -2371,7 +2371,7 @@ TransAutoShape_SmartArt_Sub_Error:
                             If Go_Or_Stop = "STOP" Then
                                 GoTo TransShapes_AS_CALL_TB_Err
                             Else
-                                Call PostMessage(p_hWnd, WM_USER + 30, 2, NowPostion)
+                                Call PostMessage(p_hWnd, WM_USER + 30, OFF_MESS_PROGRESS_POS, NowPostion)
                             End If
                         End If
 
@@ -2434,7 +2434,7 @@ TransShapes_AS_CALL_TB_Exit:
                     If Go_Or_Stop = "STOP" Then
                         GoTo TransShapes_Canvas_GroupTB_Err
                     Else
-                        Call PostMessage(p_hWnd, WM_USER + 30, 2, NowPostion)
+                        Call PostMessage(p_hWnd, WM_USER + 30, OFF_MESS_PROGRESS_POS, NowPostion)
                     End If
                 End If
 
@@ -2617,7 +2617,7 @@ TransTextEffect_Exit:
                     If Go_Or_Stop = "STOP" Then
                         GoTo TransTables_Err
                     Else
-                        Call PostMessage(p_hWnd, WM_USER + 30, 2, NowPostion)
+                        Call PostMessage(p_hWnd, WM_USER + 30, OFF_MESS_PROGRESS_POS, NowPostion)
                     End If
                 End If
 
