@@ -2420,7 +2420,7 @@ TransShapes_AS_CALL_TB_Exit:
         ' This goes through a canvas's items. It enters a nested group one level deep. Deeper
         ' groups are passed to TransShapes_Canvas as whole shapes.
         Try
-            For Each shapeks As Word.Shape In s.GroupItems
+            For Each canvasShape As Word.Shape In s.GroupItems
 
                 If bBatch = False Then
                     System.Windows.Forms.Application.DoEvents()
@@ -2439,16 +2439,16 @@ TransShapes_AS_CALL_TB_Exit:
                 End If
 
                 ' 2008年04月09日 Add 縦書き対応 canvas box を包含するglope ------------------>>>>
-                If shapeks.Type = Microsoft.Office.Core.MsoShapeType.msoGroup Then
+                If canvasShape.Type = Microsoft.Office.Core.MsoShapeType.msoGroup Then
                     ''20100709追加 ↓
-                    For Each shapeks2 As Word.Shape In shapeks.GroupItems
+                    For Each groupShape As Word.Shape In canvasShape.GroupItems
                         ' Results from TransShapes_Canvas are not tested, so one failing item
                         ' does not stop the rest.
-                        TransShapes_Canvas(shapeks2)
+                        TransShapes_Canvas(groupShape)
                     Next
                     ''20100709追加 ↑
                 Else
-                    TransShapes_Canvas(shapeks)
+                    TransShapes_Canvas(canvasShape)
                 End If
 
             Next
@@ -2582,7 +2582,7 @@ TransTextEffect_Exit:
         Dim TTRange As Word.Range
         Dim TTCell As Word.Cell
         Dim DocTable As Word.Table
-        Dim InlineShapesCount As Long
+        Dim CellParaCount As Long
         Dim i_Table As Long
         Dim nShapeCount As Long
 
@@ -2624,12 +2624,12 @@ TransTextEffect_Exit:
                 DocTable = TTObj.Tables(i)
                 For Each TTCell In DocTable.Range.Cells
                     TTRange = TTCell.Range
-                    ' Here InlineShapesCount holds the cell's paragraph count, which is read
+                    ' Here CellParaCount holds the cell's paragraph count, which is read
                     ' once per cell.
-                    InlineShapesCount = TTRange.Paragraphs.Count
+                    CellParaCount = TTRange.Paragraphs.Count
                     ii = 0               'セル内の段落数。
 
-                    While ii < InlineShapesCount
+                    While ii < CellParaCount
                         ii = ii + 1
                         'ss:全体の中の何番目かがわかるように使用している。判断してますので抜かない。
                         ss = ss + 1
