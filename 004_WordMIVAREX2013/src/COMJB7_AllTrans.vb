@@ -2069,8 +2069,7 @@ TransHeaderFooter_Exit:
                 NowPostion = NowPostion + 1
 
                 If bBatch = True Then
-                    Dim nRtnTemp3 As Boolean
-                    nRtnTemp3 = JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
+                    Call JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
                     If Go_Or_Stop = "STOP" Then
                         GoTo TransShapes_Err
                     Else
@@ -2152,8 +2151,7 @@ TransShapes_Exit:
                     GoTo TransAutoShape_Chart_Err
                 End If
             Else
-                Dim nRtnTemp4 As Boolean
-                nRtnTemp4 = JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
+                Call JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
                 If Go_Or_Stop = "STOP" Then
                     GoTo TransAutoShape_Chart_Err
                 Else
@@ -2246,8 +2244,7 @@ TransAutoShape_Chart_Sub_Error:
                     GoTo TransAutoShape_SmartArt_Err
                 End If
             Else
-                Dim nRtnTemp5 As Boolean
-                nRtnTemp5 = JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
+                Call JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
                 If Go_Or_Stop = "STOP" Then
                     GoTo TransAutoShape_SmartArt_Err
                 Else
@@ -2366,8 +2363,7 @@ TransAutoShape_SmartArt_Sub_Error:
                                 GoTo TransShapes_AS_CALL_TB_Err
                             End If
                         Else
-                            Dim nRtnTemp6 As Boolean
-                            nRtnTemp6 = JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
+                            Call JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
                             If Go_Or_Stop = "STOP" Then
                                 GoTo TransShapes_AS_CALL_TB_Err
                             Else
@@ -2429,8 +2425,7 @@ TransShapes_AS_CALL_TB_Exit:
                         GoTo TransShapes_Canvas_GroupTB_Err
                     End If
                 Else
-                    Dim nRtnTemp1 As Boolean
-                    nRtnTemp1 = JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
+                    Call JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
                     If Go_Or_Stop = "STOP" Then
                         GoTo TransShapes_Canvas_GroupTB_Err
                     Else
