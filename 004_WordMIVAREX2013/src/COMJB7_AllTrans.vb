@@ -1967,7 +1967,7 @@ SelLangTrans_Exit:
                                 If Not .Headers(HFindex(i_Index)).Range.Paragraphs(LngRange).Range.LanguageIDFarEast = L_Select_LangID(regDataNew.nCJJC_Sel, 1) Then
                                     '２００８３０２７for ドシェイプがあっても１文字も英語化されないバグ
                                     If Len(.Headers(HFindex(i_Index)).Range.Paragraphs(LngRange).Range.Text) > 0 Then
-                                        Ret_Temp = ATOneParagraphProc(.Headers(HFindex(i_Index)).Range.Paragraphs(LngRange), CLng(LngRange), nObjectsCount, nCount, Ret_Temp, False, False, True)
+                                        Ret_Temp = ATOneParagraphProc(.Headers(HFindex(i_Index)).Range.Paragraphs(LngRange), LngRange, nObjectsCount, nCount, Ret_Temp, False, False, True)
                                         If Ret_Temp Then
                                         Else
                                             GoTo TransHeaderFooter_Err
@@ -2002,7 +2002,7 @@ SelLangTrans_Exit:
 
                                 '２００８１１２６　フッター左右違い　ApplyDiffRight =-1 である時数内右側にフッターが存在した時、回り込で翻訳されないバク　１１_２６
                                 If Not .Footers(HFindex(i_Index)).Range.Paragraphs(LngRange).Range.LanguageID = L_Select_LangID(regDataNew.nCJJC_Sel, 1) Then
-                                    If ATOneParagraphProc(.Footers(HFindex(i_Index)).Range.Paragraphs(LngRange), CLng(LngRange), nObjectsCount, nCount, Ret_Temp, False, False, True) = False Then
+                                    If ATOneParagraphProc(.Footers(HFindex(i_Index)).Range.Paragraphs(LngRange), LngRange, nObjectsCount, nCount, Ret_Temp, False, False, True) = False Then
                                         GoTo TransHeaderFooter_Err
                                     End If
                                 End If

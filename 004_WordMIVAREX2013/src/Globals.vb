@@ -48,7 +48,7 @@ Friend NotInheritable Class Globals
                 ' Factory must be set before the first read, because a null _factory makes the
                 ' GetRibbonFactory call throw. The collection built here is cached, so later
                 ' reads reuse it.
-                Globals._ThisRibbonCollection = New ThisRibbonCollection(CType(Globals._factory, Microsoft.Office.Tools.Factory).GetRibbonFactory())
+                Globals._ThisRibbonCollection = New ThisRibbonCollection(Globals._factory.GetRibbonFactory())
             End If
             Return Globals._ThisRibbonCollection
         End Get
