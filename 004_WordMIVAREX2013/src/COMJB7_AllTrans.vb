@@ -204,7 +204,7 @@ Partial Module COMJB7_AllTrans
                 ' OFF_MESS_PROGRESS_MAX and OFF_MESS_PROGRESS_POS. For example, 40 paragraphs,
                 ' 2 tables and 3 shapes give a maximum of 45. NowPostion then grows by one for
                 ' each paragraph, table and top-level shape.
-                Call PostMessage(p_hWnd, WM_USER + 30, 1, lngParaCount + nDocTableCount + nDocShapesCount)
+                Call PostMessage(p_hWnd, WM_USER + 30, OFF_MESS_PROGRESS_MAX, lngParaCount + nDocTableCount + nDocShapesCount)
             End If
 
             '파라그라프에 대한 번역처리 시작
@@ -227,7 +227,7 @@ Partial Module COMJB7_AllTrans
                     If Go_Or_Stop = "STOP" Then
                         GoTo AllTransTrans_End
                     Else
-                        Call PostMessage(p_hWnd, WM_USER + 30, 2, NowPostion)
+                        Call PostMessage(p_hWnd, WM_USER + 30, OFF_MESS_PROGRESS_POS, NowPostion)
                     End If
                 Else
                     System.Windows.Forms.Application.DoEvents()
@@ -1967,7 +1967,7 @@ SelLangTrans_Exit:
                                 If Not .Headers(HFindex(i_Index)).Range.Paragraphs(LngRange).Range.LanguageIDFarEast = L_Select_LangID(regDataNew.nCJJC_Sel, 1) Then
                                     '２００８３０２７for ドシェイプがあっても１文字も英語化されないバグ
                                     If Len(.Headers(HFindex(i_Index)).Range.Paragraphs(LngRange).Range.Text) > 0 Then
-                                        Ret_Temp = ATOneParagraphProc(.Headers(HFindex(i_Index)).Range.Paragraphs(LngRange), CLng(LngRange), nObjectsCount, nCount, Ret_Temp, False, False, True)
+                                        Ret_Temp = ATOneParagraphProc(.Headers(HFindex(i_Index)).Range.Paragraphs(LngRange), LngRange, nObjectsCount, nCount, Ret_Temp, False, False, True)
                                         If Ret_Temp Then
                                         Else
                                             GoTo TransHeaderFooter_Err
@@ -2002,7 +2002,7 @@ SelLangTrans_Exit:
 
                                 '２００８１１２６　フッター左右違い　ApplyDiffRight =-1 である時数内右側にフッターが存在した時、回り込で翻訳されないバク　１１_２６
                                 If Not .Footers(HFindex(i_Index)).Range.Paragraphs(LngRange).Range.LanguageID = L_Select_LangID(regDataNew.nCJJC_Sel, 1) Then
-                                    If ATOneParagraphProc(.Footers(HFindex(i_Index)).Range.Paragraphs(LngRange), CLng(LngRange), nObjectsCount, nCount, Ret_Temp, False, False, True) = False Then
+                                    If ATOneParagraphProc(.Footers(HFindex(i_Index)).Range.Paragraphs(LngRange), LngRange, nObjectsCount, nCount, Ret_Temp, False, False, True) = False Then
                                         GoTo TransHeaderFooter_Err
                                     End If
                                 End If
@@ -2069,12 +2069,11 @@ TransHeaderFooter_Exit:
                 NowPostion = NowPostion + 1
 
                 If bBatch = True Then
-                    Dim nRtnTemp3 As Boolean
-                    nRtnTemp3 = JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
+                    Call JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
                     If Go_Or_Stop = "STOP" Then
                         GoTo TransShapes_Err
                     Else
-                        Call PostMessage(p_hWnd, WM_USER + 30, 2, NowPostion)
+                        Call PostMessage(p_hWnd, WM_USER + 30, OFF_MESS_PROGRESS_POS, NowPostion)
                     End If
                 Else
                     System.Windows.Forms.Application.DoEvents()
@@ -2152,12 +2151,11 @@ TransShapes_Exit:
                     GoTo TransAutoShape_Chart_Err
                 End If
             Else
-                Dim nRtnTemp4 As Boolean
-                nRtnTemp4 = JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
+                Call JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
                 If Go_Or_Stop = "STOP" Then
                     GoTo TransAutoShape_Chart_Err
                 Else
-                    Call PostMessage(p_hWnd, WM_USER + 30, 2, NowPostion)
+                    Call PostMessage(p_hWnd, WM_USER + 30, OFF_MESS_PROGRESS_POS, NowPostion)
                 End If
             End If
 
@@ -2246,12 +2244,11 @@ TransAutoShape_Chart_Sub_Error:
                     GoTo TransAutoShape_SmartArt_Err
                 End If
             Else
-                Dim nRtnTemp5 As Boolean
-                nRtnTemp5 = JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
+                Call JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
                 If Go_Or_Stop = "STOP" Then
                     GoTo TransAutoShape_SmartArt_Err
                 Else
-                    Call PostMessage(p_hWnd, WM_USER + 30, 2, NowPostion)
+                    Call PostMessage(p_hWnd, WM_USER + 30, OFF_MESS_PROGRESS_POS, NowPostion)
                 End If
             End If
 
@@ -2366,12 +2363,11 @@ TransAutoShape_SmartArt_Sub_Error:
                                 GoTo TransShapes_AS_CALL_TB_Err
                             End If
                         Else
-                            Dim nRtnTemp6 As Boolean
-                            nRtnTemp6 = JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
+                            Call JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
                             If Go_Or_Stop = "STOP" Then
                                 GoTo TransShapes_AS_CALL_TB_Err
                             Else
-                                Call PostMessage(p_hWnd, WM_USER + 30, 2, NowPostion)
+                                Call PostMessage(p_hWnd, WM_USER + 30, OFF_MESS_PROGRESS_POS, NowPostion)
                             End If
                         End If
 
@@ -2420,7 +2416,7 @@ TransShapes_AS_CALL_TB_Exit:
         ' This goes through a canvas's items. It enters a nested group one level deep. Deeper
         ' groups are passed to TransShapes_Canvas as whole shapes.
         Try
-            For Each shapeks As Word.Shape In s.GroupItems
+            For Each canvasShape As Word.Shape In s.GroupItems
 
                 If bBatch = False Then
                     System.Windows.Forms.Application.DoEvents()
@@ -2429,26 +2425,25 @@ TransShapes_AS_CALL_TB_Exit:
                         GoTo TransShapes_Canvas_GroupTB_Err
                     End If
                 Else
-                    Dim nRtnTemp1 As Boolean
-                    nRtnTemp1 = JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
+                    Call JL4RegReadString("FileTransGoSetting", Go_Or_Stop, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
                     If Go_Or_Stop = "STOP" Then
                         GoTo TransShapes_Canvas_GroupTB_Err
                     Else
-                        Call PostMessage(p_hWnd, WM_USER + 30, 2, NowPostion)
+                        Call PostMessage(p_hWnd, WM_USER + 30, OFF_MESS_PROGRESS_POS, NowPostion)
                     End If
                 End If
 
                 ' 2008年04月09日 Add 縦書き対応 canvas box を包含するglope ------------------>>>>
-                If shapeks.Type = Microsoft.Office.Core.MsoShapeType.msoGroup Then
+                If canvasShape.Type = Microsoft.Office.Core.MsoShapeType.msoGroup Then
                     ''20100709追加 ↓
-                    For Each shapeks2 As Word.Shape In shapeks.GroupItems
+                    For Each groupShape As Word.Shape In canvasShape.GroupItems
                         ' Results from TransShapes_Canvas are not tested, so one failing item
                         ' does not stop the rest.
-                        TransShapes_Canvas(shapeks2)
+                        TransShapes_Canvas(groupShape)
                     Next
                     ''20100709追加 ↑
                 Else
-                    TransShapes_Canvas(shapeks)
+                    TransShapes_Canvas(canvasShape)
                 End If
 
             Next
@@ -2582,7 +2577,7 @@ TransTextEffect_Exit:
         Dim TTRange As Word.Range
         Dim TTCell As Word.Cell
         Dim DocTable As Word.Table
-        Dim InlineShapesCount As Long
+        Dim CellParaCount As Long
         Dim i_Table As Long
         Dim nShapeCount As Long
 
@@ -2617,19 +2612,19 @@ TransTextEffect_Exit:
                     If Go_Or_Stop = "STOP" Then
                         GoTo TransTables_Err
                     Else
-                        Call PostMessage(p_hWnd, WM_USER + 30, 2, NowPostion)
+                        Call PostMessage(p_hWnd, WM_USER + 30, OFF_MESS_PROGRESS_POS, NowPostion)
                     End If
                 End If
 
                 DocTable = TTObj.Tables(i)
                 For Each TTCell In DocTable.Range.Cells
                     TTRange = TTCell.Range
-                    ' Here InlineShapesCount holds the cell's paragraph count, which is read
+                    ' Here CellParaCount holds the cell's paragraph count, which is read
                     ' once per cell.
-                    InlineShapesCount = TTRange.Paragraphs.Count
+                    CellParaCount = TTRange.Paragraphs.Count
                     ii = 0               'セル内の段落数。
 
-                    While ii < InlineShapesCount
+                    While ii < CellParaCount
                         ii = ii + 1
                         'ss:全体の中の何番目かがわかるように使用している。判断してますので抜かない。
                         ss = ss + 1
