@@ -14,8 +14,8 @@ Module COMJB7_TransPPSheet
         Dim LineWork As Integer
         Dim i, j, k, ParagraphCount, ParagraphLineCount As Integer
         Dim CellColumn, CellRow As Integer
-        Dim ParagraphLeng, pwk As Integer
-        Dim pwk2 As Integer
+        Dim nCharPos, nAsc As Integer
+        Dim nCharCount As Integer
         Dim LineJoin As Integer
         Dim Result As Long
         Dim strDllProcID As String
@@ -161,8 +161,8 @@ Module COMJB7_TransPPSheet
                                             ' two spaces and a paragraph mark are skipped. The
                                             ' scan reads every character and does not stop early.
                                             flgspace = True
-                                            For ParagraphLeng = 1 To oShape.TextFrame.TextRange.Length
-                                                If Asc(oShape.TextFrame.TextRange.Characters(ParagraphLeng, 1).Text) >= 0 And Asc(oShape.TextFrame.TextRange.Characters(ParagraphLeng, 1).Text) <= 32 Then
+                                            For nCharPos = 1 To oShape.TextFrame.TextRange.Length
+                                                If Asc(oShape.TextFrame.TextRange.Characters(nCharPos, 1).Text) >= 0 And Asc(oShape.TextFrame.TextRange.Characters(nCharPos, 1).Text) <= 32 Then
 
                                                 Else
                                                     flgspace = False
@@ -209,9 +209,9 @@ Module COMJB7_TransPPSheet
 
                                                     For LineWork = 1 To oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines.Count
 
-                                                        pwk2 = oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count
-                                                        pwk = Asc(oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(pwk2).Text)
-                                                        Select Case pwk
+                                                        nCharCount = oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count
+                                                        nAsc = Asc(oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(nCharCount).Text)
+                                                        Select Case nAsc
                                                             Case 11
                                                                 flgCR = True
                                                                 ' This Exit For leaves only the line loop; the flag
@@ -243,9 +243,9 @@ Module COMJB7_TransPPSheet
                                                         For LineWork = oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines.Count To 1 Step -1
                                                             LineJoin = LineJoin + 1
                                                             If LineWork > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork - 1).Text, 1)) = 0 Then Continue For
-                                                            pwk2 = oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters.Count()
-                                                            pwk = Asc(oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(pwk2).Text)
-                                                            Select Case pwk
+                                                            nCharCount = oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters.Count()
+                                                            nAsc = Asc(oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(nCharCount).Text)
+                                                            Select Case nAsc
                                                                 Case 13, 11, 10
                                                                     ' A trailing paragraph mark (13), line break (11) or
                                                                     ' line feed (10) is left out of the range, so it
@@ -253,20 +253,20 @@ Module COMJB7_TransPPSheet
                                                                     ' by code 11 has 4 characters, and 3 are sent. A
                                                                     ' line holding only a break drops to 0 and is
                                                                     ' skipped.
-                                                                    pwk2 = pwk2 - 1
+                                                                    nCharCount = nCharCount - 1
                                                                 Case Else
                                                                     '処理なし
                                                             End Select
-                                                            If pwk2 > 0 Then
+                                                            If nCharCount > 0 Then
 
                                                                 Result = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
 
                                                                 ' Copy and Paste replace only these characters, so
                                                                 ' the break after them stays where it was.
-                                                                oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Copy()
+                                                                oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, nCharCount).Copy()
                                                                 Result = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                                 If Result > 0 Then
-                                                                    oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Paste()
+                                                                    oShape.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, nCharCount).Paste()
                                                                     My.Computer.Clipboard.Clear()
                                                                 Else
                                                                     ' When a line fails, the later lines are already
@@ -451,8 +451,8 @@ Module COMJB7_TransPPSheet
                                             ' This is the same whitespace-only test as in the
                                             ' group path.
                                             flgspace = True
-                                            For ParagraphLeng = 1 To .TextFrame.TextRange.Length
-                                                If Asc(.TextFrame.TextRange.Characters(ParagraphLeng, 1).Text) >= 0 And Asc(.TextFrame.TextRange.Characters(ParagraphLeng, 1).Text) <= 32 Then
+                                            For nCharPos = 1 To .TextFrame.TextRange.Length
+                                                If Asc(.TextFrame.TextRange.Characters(nCharPos, 1).Text) >= 0 And Asc(.TextFrame.TextRange.Characters(nCharPos, 1).Text) <= 32 Then
 
                                                 Else
                                                     flgspace = False
@@ -484,9 +484,9 @@ Module COMJB7_TransPPSheet
 
                                                     For LineWork = 1 To .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines.Count
 
-                                                        pwk2 = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count()
-                                                        pwk = Asc(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(pwk2).Text)
-                                                        Select Case pwk
+                                                        nCharCount = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count()
+                                                        nAsc = Asc(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(nCharCount).Text)
+                                                        Select Case nAsc
                                                             Case 11
                                                                 flgCR = True
                                                                 Exit For
@@ -514,26 +514,26 @@ Module COMJB7_TransPPSheet
                                                             LineJoin = LineJoin + 1
                                                             If LineWork > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork - 1).Text, 1)) = 0 Then Continue For
 
-                                                            pwk2 = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters.Count
-                                                            pwk = Asc(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(pwk2).Text)
-                                                            Select Case pwk
+                                                            nCharCount = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters.Count
+                                                            nAsc = Asc(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(nCharCount).Text)
+                                                            Select Case nAsc
                                                                 Case 13, 11, 10
                                                                     ' The trailing break is kept out of the range, as in
                                                                     ' the group path. A line holding only a break is
                                                                     ' skipped.
-                                                                    pwk2 = pwk2 - 1
+                                                                    nCharCount = nCharCount - 1
                                                                 Case Else
                                                                     '処理なし
                                                             End Select
-                                                            If pwk2 > 0 Then
+                                                            If nCharCount > 0 Then
 
 
                                                                 Result = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
 
-                                                                .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Copy()
+                                                                .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, nCharCount).Copy()
                                                                 Result = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                                 If Result > 0 Then
-                                                                    .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Paste()
+                                                                    .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, nCharCount).Paste()
                                                                     My.Computer.Clipboard.Clear()
                                                                 Else
                                                                     GoTo TransNext
@@ -658,8 +658,8 @@ Module COMJB7_TransPPSheet
                                                                     ' This is the same whitespace-only test, applied per
                                                                     ' cell.
                                                                     flgspace = True
-                                                                    For ParagraphLeng = 1 To .TextFrame.TextRange.Length
-                                                                        If Asc(.TextFrame.TextRange.Characters(ParagraphLeng, 1).Text) >= 0 And Asc(.TextFrame.TextRange.Characters(ParagraphLeng, 1).Text) <= 32 Then
+                                                                    For nCharPos = 1 To .TextFrame.TextRange.Length
+                                                                        If Asc(.TextFrame.TextRange.Characters(nCharPos, 1).Text) >= 0 And Asc(.TextFrame.TextRange.Characters(nCharPos, 1).Text) <= 32 Then
 
                                                                         Else
                                                                             flgspace = False
@@ -691,9 +691,9 @@ Module COMJB7_TransPPSheet
 
                                                                             For LineWork = 1 To .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines.Count
 
-                                                                                pwk2 = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count()
-                                                                                pwk = Asc(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(pwk2).Text)
-                                                                                Select Case pwk
+                                                                                nCharCount = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count()
+                                                                                nAsc = Asc(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(nCharCount).Text)
+                                                                                Select Case nAsc
                                                                                     Case 11
                                                                                         flgCR = True
                                                                                         Exit For
@@ -717,21 +717,21 @@ Module COMJB7_TransPPSheet
                                                                                 For LineWork = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines.Count To 1 Step -1
                                                                                     LineJoin = LineJoin + 1
                                                                                     If LineWork > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork - 1).Text, 1)) = 0 Then Continue For
-                                                                                    pwk2 = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters.Count()
-                                                                                    pwk = Asc(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(pwk2).Text)
-                                                                                    Select Case pwk
+                                                                                    nCharCount = .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters.Count()
+                                                                                    nAsc = Asc(.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(nCharCount).Text)
+                                                                                    Select Case nAsc
                                                                                         Case 13, 11, 10
-                                                                                            pwk2 = pwk2 - 1
+                                                                                            nCharCount = nCharCount - 1
                                                                                         Case Else
                                                                                             '処理なし
                                                                                     End Select
-                                                                                    If pwk2 > 0 Then
+                                                                                    If nCharCount > 0 Then
                                                                                         Result = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
 
-                                                                                        .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Copy()
+                                                                                        .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, nCharCount).Copy()
                                                                                         Result = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                                                         If Result > 0 Then
-                                                                                            .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Paste()
+                                                                                            .TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, nCharCount).Paste()
                                                                                             My.Computer.Clipboard.Clear()
                                                                                         Else
                                                                                             GoTo TransNext
@@ -872,9 +872,9 @@ NOSELECTION:
                 flgCR = False
                 For ParagraphWork = 1 To .TextRange.Paragraphs.Count
                     For LineWork = 1 To .TextRange.Paragraphs(ParagraphWork).Lines.Count
-                        pwk2 = .TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count()
-                        pwk = Asc(.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(pwk2).Text)
-                        Select Case pwk
+                        nCharCount = .TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count()
+                        nAsc = Asc(.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(nCharCount).Text)
+                        Select Case nAsc
                             Case 11
                                 flgCR = True
                                 Exit For
@@ -892,22 +892,22 @@ NOSELECTION:
                         For LineWork = .TextRange.Paragraphs(ParagraphWork).Lines.Count To 1 Step -1
                             LineJoin = LineJoin + 1
                             If LineWork > 1 AndAlso InStr(vbVerticalTab & vbLf, Right(.TextRange.Paragraphs(ParagraphWork).Lines(LineWork - 1).Text, 1)) = 0 Then Continue For
-                            pwk2 = .TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters.Count()
-                            pwk = Asc(.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(pwk2).Text)
-                            Select Case pwk
+                            nCharCount = .TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters.Count()
+                            nAsc = Asc(.TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(nCharCount).Text)
+                            Select Case nAsc
                                 Case 13, 11, 10
-                                    pwk2 = pwk2 - 1
+                                    nCharCount = nCharCount - 1
                                 Case Else
                                     '処理なし
                             End Select
-                            If pwk2 > 0 Then
+                            If nCharCount > 0 Then
 
                                 Result = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
 
-                                .TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Copy()
+                                .TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, nCharCount).Copy()
                                 Result = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                 If Result > 0 Then
-                                    .TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, pwk2).Paste()
+                                    .TextRange.Paragraphs(ParagraphWork).Lines(LineWork, LineJoin).Characters(1, nCharCount).Paste()
                                     My.Computer.Clipboard.Clear()
                                 Else
                                     ' A failed notes line ends the run through TransNext. The
