@@ -26,16 +26,16 @@ Module COMJB7_TransPPBook
         Dim i As Integer, nLineCounter As Integer, iReturn As Long
         Dim k As Integer, nLineCount1 As Integer, nCharCount As Integer, nLineJoin As Integer
         Dim nAsc As Integer
-        Dim l As Long
+        Dim iWndResult As Long
         Dim bParaHaveLine13 As Boolean  'sign of Paragraph include ver-line('
         Dim bRet As Boolean
         Dim sBuf As String              '動作設定
         Dim bHaveText As Boolean        'blank check of the textframe2
-        Dim K1 As Long
+        Dim retStatus As Long
         Dim nMatsusaiNum As Integer
         Dim nMatsusaiBeginPosition As Integer
         Dim nCol As Integer, nRow As Integer
-        Dim sTr As String
+        Dim strFullName As String
 
         On Error GoTo ErrTransBook
 
@@ -44,13 +44,13 @@ Module COMJB7_TransPPBook
         sBuf = ""
 
         If bBatch = False Then
-            sTr = ""
+            strFullName = ""
 
             ' With bCreateBook set, a copy is saved and opened, and that copy is what gets
             ' translated. Otherwise the open presentation is changed in place after an optional
             ' warning. Batch runs skip both prompts.
             If regDataNew.bCreateBook = True Then
-                If (Not CopyPasteAll(sTr)) Then
+                If (Not CopyPasteAll(strFullName)) Then
                     TransBook = -1
                     Exit Function
                 End If
@@ -81,7 +81,7 @@ Module COMJB7_TransPPBook
             iProgressEnd = oPPoint.ActivePresentation.Slides.Count
 
             '拡張APIのメッセージ０－バーの初期化処理
-            l = PostMessage(p_hWnd, 1054, 1, iProgressEnd)
+            iWndResult = PostMessage(p_hWnd, 1054, 1, iProgressEnd)
         End If
 
         ' From here on, errors land on ErrTransBook_Shapes rather than ErrTransBook. A failure
@@ -91,7 +91,7 @@ Module COMJB7_TransPPBook
         ' Sets "MutexTrans". Every path out after this line passes through a "Get" of the same key
         ' with 0, either at ErrTransBook_Shape_TextRange or at ErrTransBook. Any new exit added
         ' after this point has to do the same.
-        K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "MutexTrans", 1000)
+        retStatus = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "MutexTrans", 1000)
 
         '原語のワードを開く
         Call JSWordAppInitial(L_Select(regDataNew.nCJJC_Sel), 3)
@@ -129,7 +129,7 @@ Module COMJB7_TransPPBook
                 If sBuf = "STOP" Then Exit For
 
                 '拡張APIのメッセージ０－バーの更新処理
-                l = PostMessage(p_hWnd, 1054, 2, i)
+                iWndResult = PostMessage(p_hWnd, 1054, 2, i)
             End If
 
             With oPPoint.ActivePresentation.Slides(i)
@@ -262,7 +262,7 @@ Module COMJB7_TransPPBook
                                                                     nCharCount = nCharCount - 1
                                                                 End If
                                                                 If nCharCount > 0 Then
-                                                                    K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
+                                                                    retStatus = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
                                                                     ' The clipboard is the only channel to the engine.
                                                                     ' The range is copied, JSWordClipTransClip
                                                                     ' translates the clipboard content, and the result
@@ -282,7 +282,7 @@ Module COMJB7_TransPPBook
                                                             Next nLineCounter
                                                         Next nParaCols
                                                     Else
-                                                        K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
+                                                        retStatus = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
                                                         .TextFrame.TextRange.Copy()
 
                                                         iReturn = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
@@ -470,7 +470,7 @@ Module COMJB7_TransPPBook
                                                     End If
 
                                                     If nCharCount > 0 Then
-                                                        K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
+                                                        retStatus = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
                                                         .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(1, nCharCount).Copy()
                                                         iReturn = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                         If iReturn > 0 Then
@@ -484,7 +484,7 @@ Module COMJB7_TransPPBook
                                                 Next nLineCounter
                                             Next nParaCols
                                         Else
-                                            K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
+                                            retStatus = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
                                             .TextFrame.TextRange.Copy()
                                             iReturn = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                             If iReturn > 0 Then
@@ -624,7 +624,7 @@ Module COMJB7_TransPPBook
                                                                         nCharCount = nCharCount - 1
                                                                     End If
                                                                     If nCharCount > 0 Then
-                                                                        K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
+                                                                        retStatus = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
                                                                         .TextFrame.TextRange.Paragraphs(nParaCols, -1).Lines(nMatsusaiNum, nLineJoin).Characters(1, nCharCount).Copy()
                                                                         iReturn = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                                         If iReturn > 0 Then
@@ -638,7 +638,7 @@ Module COMJB7_TransPPBook
                                                                 Next nMatsusaiNum
                                                             Next nParaCols
                                                         Else
-                                                            K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
+                                                            retStatus = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
                                                             .TextFrame.TextRange.Copy()
                                                             iReturn = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                                             If iReturn > 0 Then
@@ -759,7 +759,7 @@ Module COMJB7_TransPPBook
                                     End If
 
                                     If nCharCount > 0 Then
-                                        K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
+                                        retStatus = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
                                         .TextRange.Paragraphs(nParaCols, -1).Lines(nLineCounter, nLineJoin).Characters(1, nCharCount).Copy()
                                         iReturn = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                                         If iReturn > 0 Then
@@ -773,7 +773,7 @@ Module COMJB7_TransPPBook
                                 Next nLineCounter
                             Next nParaCols
                         Else
-                            K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
+                            retStatus = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Set", "ClipTransInvoke", 1)
                             .TextRange.Copy()
                             iReturn = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4)
                             If iReturn > 0 Then
@@ -817,7 +817,7 @@ ErrTransBook_Shape_TextRange:
         ' that call, including cancel and failure.
         iReturn = JSWordClose(L_Select(regDataNew.nCJJC_Sel))
 
-        K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
+        retStatus = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
 
         If bBatch = False Then
             ' The progress dialog exists on screen only in interactive mode, so Atoshimatu is
@@ -831,7 +831,7 @@ ErrTransBook_Shape_TextRange:
         Exit Function
 
 ErrTransBook:
-        K1 = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
+        retStatus = JSWordKjdllState(L_Select(regDataNew.nCJJC_Sel), "Get", "MutexTrans", 0)
         TransBook = -1
 
     End Function
@@ -910,25 +910,25 @@ ErrTransAutoShape_SmartArt_Sub:
     Public Function TransAutoShape_Chart(ByVal shapeObj As Microsoft.Office.Interop.PowerPoint.Shape) As Boolean
         Dim bIsNewLine As Boolean
         Dim bRet As Boolean
-        Dim nShpIdx As Long, iReturn As Long, ik As Long, il As Long, im As Long
+        Dim nPieceLen As Long, iReturn As Long, ik As Long, il As Long, im As Long
         Dim iClip As Long
         Dim sClip As String, sBf As String
 
-        For Each sOwitm As Microsoft.Office.Interop.PowerPoint.Shape In shapeObj.Chart.Shapes
-            If sOwitm.Type = Microsoft.Office.Core.MsoShapeType.msoGroup Then
-                Call TransAutoShape_Group(sOwitm)
-            ElseIf sOwitm.Type = Microsoft.Office.Core.MsoShapeType.msoChart Then
-                Call TransAutoShape_Chart(sOwitm)
-            ElseIf sOwitm.Type = Microsoft.Office.Core.MsoShapeType.msoSmartArt Then
-                bRet = TransAutoShape_SmartArt(sOwitm)
+        For Each txtShape As Microsoft.Office.Interop.PowerPoint.Shape In shapeObj.Chart.Shapes
+            If txtShape.Type = Microsoft.Office.Core.MsoShapeType.msoGroup Then
+                Call TransAutoShape_Group(txtShape)
+            ElseIf txtShape.Type = Microsoft.Office.Core.MsoShapeType.msoChart Then
+                Call TransAutoShape_Chart(txtShape)
+            ElseIf txtShape.Type = Microsoft.Office.Core.MsoShapeType.msoSmartArt Then
+                bRet = TransAutoShape_SmartArt(txtShape)
                 If bRet = False Then
                     GoTo ErrTransAutoShape_SubAndTest
                 End If
-            ElseIf sOwitm.Type = Microsoft.Office.Core.MsoShapeType.msoComment Or _
-                sOwitm.Type = Microsoft.Office.Core.MsoShapeType.msoTextBox Or _
-                sOwitm.Type = Microsoft.Office.Core.MsoShapeType.msoAutoShape Or _
-                sOwitm.Type = Microsoft.Office.Core.MsoShapeType.msoCallout Then
-                bRet = TransAutoShape_Sub(sOwitm)
+            ElseIf txtShape.Type = Microsoft.Office.Core.MsoShapeType.msoComment Or _
+                txtShape.Type = Microsoft.Office.Core.MsoShapeType.msoTextBox Or _
+                txtShape.Type = Microsoft.Office.Core.MsoShapeType.msoAutoShape Or _
+                txtShape.Type = Microsoft.Office.Core.MsoShapeType.msoCallout Then
+                bRet = TransAutoShape_Sub(txtShape)
                 If bRet = False Then
                     GoTo ErrTransAutoShape_SubAndTest
                 End If
@@ -959,11 +959,11 @@ ErrTransAutoShape_SmartArt_Sub:
                     ' When ik equals il, the piece is empty because the LF sits at il, so only the
                     ' LF is kept and the engine is not called.
                     If ik > il Then
-                        nShpIdx = ik - il
+                        nPieceLen = ik - il
                         If Not bIsNewLine Then
-                            nShpIdx = nShpIdx + 1
+                            nPieceLen = nPieceLen + 1
                         End If
-                        sClip = shapeObj.Chart.ChartTitle.Characters(il, nShpIdx).Text
+                        sClip = shapeObj.Chart.ChartTitle.Characters(il, nPieceLen).Text
 
                         My.Computer.Clipboard.Clear()
                         My.Computer.Clipboard.SetText(sClip)
@@ -997,9 +997,9 @@ ErrTransAutoShape_SmartArt_Sub:
                             End If
                         End If
                         sBf = sBf & Left(sClip, iClip)
-                        ' No LF is added after the last piece, because nShpIdx + il reaches im
+                        ' No LF is added after the last piece, because nPieceLen + il reaches im
                         ' there.
-                        If (nShpIdx + il) < im Then
+                        If (nPieceLen + il) < im Then
                             sBf = sBf & vbLf
                         End If
                     Else
@@ -1028,7 +1028,7 @@ ErrTransAutoShape_SubAndTest:
     ''' </summary>
     Public Function TransAutoShape_Sub(ByVal shapeObj As Microsoft.Office.Interop.PowerPoint.Shape) As Boolean
         Dim bIsNewLine As Boolean
-        Dim nShpIdx As Long, iReturn As Long, il As Long, im As Long
+        Dim nPieceLen As Long, iReturn As Long, il As Long, im As Long
         Dim sClip As String, sTr As String
         Dim ik As Long
         Dim iClip As Long
@@ -1054,12 +1054,12 @@ ErrTransAutoShape_SubAndTest:
                 ' ik = il means an LF at the start of the piece. Only the LF is kept, and the
                 ' engine is not called.
                 If ik > il Then
-                    nShpIdx = ik - il
+                    nPieceLen = ik - il
                     If Not bIsNewLine Then
-                        nShpIdx = nShpIdx + 1
+                        nPieceLen = nPieceLen + 1
                     End If
 
-                    sClip = shapeObj.TextFrame2.TextRange.Characters(il, nShpIdx).Text
+                    sClip = shapeObj.TextFrame2.TextRange.Characters(il, nPieceLen).Text
 
                     My.Computer.Clipboard.Clear()
                     My.Computer.Clipboard.SetText(sClip)
@@ -1088,7 +1088,7 @@ ErrTransAutoShape_SubAndTest:
                     End If
 
                     sTr = sTr & Left(sClip, iClip)
-                    If (nShpIdx + il) < im Then
+                    If (nPieceLen + il) < im Then
                         sTr = sTr & vbLf
                     End If
                 Else
@@ -1117,20 +1117,20 @@ ErrTransAutoShape_Sub:
     ''' </summary>
     Public Function TransAutoShape_Group(ByVal shapeObj As Microsoft.Office.Interop.PowerPoint.Shape) As Boolean
         Dim bRet As Boolean
-        For Each sOwitm As Microsoft.Office.Interop.PowerPoint.Shape In shapeObj.GroupItems
-            If sOwitm.Type = Microsoft.Office.Core.MsoShapeType.msoGroup Then
-                Call TransAutoShape_Group(sOwitm)
-            ElseIf sOwitm.Type = Microsoft.Office.Core.MsoShapeType.msoChart Then
-            ElseIf sOwitm.Type = Microsoft.Office.Core.MsoShapeType.msoSmartArt Then
-                bRet = TransAutoShape_SmartArt(sOwitm)
+        For Each txtShape As Microsoft.Office.Interop.PowerPoint.Shape In shapeObj.GroupItems
+            If txtShape.Type = Microsoft.Office.Core.MsoShapeType.msoGroup Then
+                Call TransAutoShape_Group(txtShape)
+            ElseIf txtShape.Type = Microsoft.Office.Core.MsoShapeType.msoChart Then
+            ElseIf txtShape.Type = Microsoft.Office.Core.MsoShapeType.msoSmartArt Then
+                bRet = TransAutoShape_SmartArt(txtShape)
 
                 If bRet = False Then
                     GoTo ErrTransAutoShape_Group_Sub
                 End If
-            ElseIf sOwitm.Type = Microsoft.Office.Core.MsoShapeType.msoTextBox Or _
-                sOwitm.Type = Microsoft.Office.Core.MsoShapeType.msoAutoShape Or _
-                sOwitm.Type = Microsoft.Office.Core.MsoShapeType.msoCallout Then
-                bRet = TransAutoShape_Sub(sOwitm)
+            ElseIf txtShape.Type = Microsoft.Office.Core.MsoShapeType.msoTextBox Or _
+                txtShape.Type = Microsoft.Office.Core.MsoShapeType.msoAutoShape Or _
+                txtShape.Type = Microsoft.Office.Core.MsoShapeType.msoCallout Then
+                bRet = TransAutoShape_Sub(txtShape)
                 If bRet = False Then
                     GoTo ErrTransAutoShape_Group_Sub
                 End If

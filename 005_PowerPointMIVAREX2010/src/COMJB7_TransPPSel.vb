@@ -15,7 +15,7 @@ Module COMJB7_TransPPSel
     End Function
 
     Public Function JSVRSelTrans() As Long
-        Dim bLocaleChanged As Boolean
+        Dim bClipHasData As Boolean
         Dim AssDialog As COMJB7_AssertDialog
         Dim CompleteDialog As COMJB7_CompleteDialog
         Dim nStart As Integer
@@ -78,8 +78,8 @@ Module COMJB7_TransPPSel
                     ' In clipboard mode the converted text stays on the clipboard and the
                     ' selection is not changed. The returned flag also gates the completion dialog
                     ' below.
-                    bLocaleChanged = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4) > 0
-                    If bLocaleChanged = True Then
+                    bClipHasData = JSWordClipTransClip(L_Select(regDataNew.nCJJC_Sel), 1, 4) > 0
+                    If bClipHasData = True Then
                         GoTo endsub
                     End If
 
@@ -205,7 +205,7 @@ endsub:
 
         lClipCharas = JSWordClose(L_Select(regDataNew.nCJJC_Sel))
 
-        If (regDataNew.bSelToClipboard = True) And (bLocaleChanged = True) And (regDataNew.bDisplayCompleteMessage = True) Then
+        If (regDataNew.bSelToClipboard = True) And (bClipHasData = True) And (regDataNew.bDisplayCompleteMessage = True) Then
             CompleteDialog.Show()
         End If
 
