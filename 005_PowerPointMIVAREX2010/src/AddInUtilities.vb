@@ -23,10 +23,10 @@ Public Class AddInUtilities
         Dim sSrc As String = ""
         Dim sDst As String = ""
 
-        bRet = JL4RegReadString("TransDir", sDir, -2147483647, "Software\Quatevel\jBeijing7\PowerPoint")
-        bRet = JL4RegReadString("TransSrc", sSrc, -2147483647, "Software\Quatevel\jBeijing7\PowerPoint")
-        bRet = JL4RegReadString("TransDst", sDst, -2147483647, "Software\Quatevel\jBeijing7\PowerPoint")
-        bRet = JL4RegReadLong("TransPHWND", p_hWnd, -2147483647, "Software\Quatevel\jBeijing7\PowerPoint")
+        bRet = JL4RegReadString("TransDir", sDir, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7\PowerPoint")
+        bRet = JL4RegReadString("TransSrc", sSrc, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7\PowerPoint")
+        bRet = JL4RegReadString("TransDst", sDst, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7\PowerPoint")
+        bRet = JL4RegReadLong("TransPHWND", p_hWnd, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7\PowerPoint")
 
         bBatch = True
 
@@ -67,7 +67,7 @@ Public Class AddInUtilities
         oPPoint.ActivePresentation.Save()
 
         ' "OK" is written only after Save returns.
-        bRet = JL4RegWriteString("TransRes", "OK", -2147483647, "Software\Quatevel\jBeijing7\PowerPoint")
+        bRet = JL4RegWriteString("TransRes", "OK", HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7\PowerPoint")
 
         bBatch = False
 

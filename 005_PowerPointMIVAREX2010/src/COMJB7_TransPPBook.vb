@@ -125,7 +125,7 @@ Module COMJB7_TransPPBook
             Else
                 ' In batch mode the registry value FileTransGoSetting under HKEY_CURRENT_USER is
                 ' read before every slide. Only the exact text "STOP" ends the run.
-                bRet = JL4RegReadString("FileTransGoSetting", sBuf, &H80000001, "Software\Quatevel\jBeijing7")
+                bRet = JL4RegReadString("FileTransGoSetting", sBuf, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
                 If sBuf = "STOP" Then Exit For
 
                 '拡張APIのメッセージ０－バーの更新処理

@@ -564,9 +564,8 @@ Catch1:
         ' instead.
         TransMethodBtn.Label = L_Select_Str(nCJ_JCSel)
 
-        ' -2147483647 is &H80000001, the HKEY_CURRENT_USER hive. This line is reached only when
-        ' every step above succeeded.
-        Call COMJB7_Lib.JL4RegWriteString("TransPreParations", "GO", -2147483647L, "Software\Quatevel\jBeijing7\PowerPoint")
+        ' This line is reached only when every step above succeeded.
+        Call COMJB7_Lib.JL4RegWriteString("TransPreParations", "GO", HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7\PowerPoint")
 
 Catch1:
 
