@@ -1162,7 +1162,7 @@ ErrTransAutoShape_Group_Sub:
 
         'ファイル一度も保存されていない場合は文字列の長さは０ byes.
         If CurPath = "" Or CurName = "" Then
-            MsgBox("翻訳を実行する前に現在の文書を保管してください。", CInt(MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly), sTitle)
+            MsgBox("翻訳を実行する前に現在の文書を保管してください。", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, sTitle)
             CopyPasteAll = False
             Exit Function
         End If
@@ -1173,14 +1173,14 @@ ErrTransAutoShape_Group_Sub:
         strSaveFullName = String.Format("{0}\{1}", CurPath, sNewName)
         sMessage = "翻訳結果を以下のファイルに作成します。よろしいですか？" & vbCr & vbCr & "訳文ファイル: " & strSaveFullName
 
-        If (MsgBox(sMessage, CInt(MsgBoxStyle.Question + MsgBoxStyle.YesNo), sTitle) = MsgBoxResult.No) Then
+        If (MsgBox(sMessage, MsgBoxStyle.Question + MsgBoxStyle.YesNo, sTitle) = MsgBoxResult.No) Then
             CopyPasteAll = False
             Exit Function
         End If
 
         oPPoint.ActivePresentation.SaveCopyAs(strSaveFullName)
         If (Err.Number <> 0) Then
-            MsgBox("訳文ファイルの作成に失敗しました。", CInt(MsgBoxStyle.OkOnly), sTitle)
+            MsgBox("訳文ファイルの作成に失敗しました。", MsgBoxStyle.OkOnly, sTitle)
             CopyPasteAll = False
             Exit Function
         End If
