@@ -21,15 +21,15 @@ Module COMJB7_TransPPSheet
         Dim strDllProcID As String
         Dim oSlide As PowerPoint.Slide
         Dim oShape As PowerPoint.Shape
-        Dim myCap As COMJB7_TransKeikaDlg
-        Dim CM As COMJB7_AssertDialog
+        Dim frmTKeika As COMJB7_TransKeikaDlg
+        Dim frmassert As COMJB7_AssertDialog
         Dim flgspace As Boolean
         Dim flgCR As Boolean
         Dim strMessage As String
         Dim strSaveFullName As String
 
-        myCap = New COMJB7_TransKeikaDlg
-        CM = New COMJB7_AssertDialog
+        frmTKeika = New COMJB7_TransKeikaDlg
+        frmassert = New COMJB7_AssertDialog
 
         ' Errors while preparing go to TransError and return -1. This includes the open, delete
         ' and save calls in CopyPaste that are outside its Try blocks.
@@ -49,8 +49,8 @@ Module COMJB7_TransPPSheet
         Else
             ' >>>既存のシートを翻訳する <<<
             If regDataNew.bDisplayAlert = True Then
-                Call CM.ShowDialog()
-                CM.Dispose()
+                Call frmassert.ShowDialog()
+                frmassert.Dispose()
                 ' This is read after the modal dialog closes. When it is set, -1 is returned
                 ' before any shape is touched.
                 If gbCanceled Then
@@ -59,8 +59,8 @@ Module COMJB7_TransPPSheet
             End If
         End If
 
-        myCap.bSelTransFlag = False
-        myCap.Show()
+        frmTKeika.bSelTransFlag = False
+        frmTKeika.Show()
 
         ' From here on, a runtime error anywhere in the shape loop ends the run through TransNext.
         ' The run then returns 0, not -1, and the shapes already done keep their translation.
@@ -102,7 +102,7 @@ Module COMJB7_TransPPSheet
             ' checked once per top-level shape, so a cancel takes effect only between shapes and
             ' skips the notes.
             System.Windows.Forms.Application.DoEvents()
-            If myCap.bSelTransFlag = True Then
+            If frmTKeika.bSelTransFlag = True Then
                 GoTo TransNext
             End If ' ---Cancel---
 
@@ -970,7 +970,7 @@ TransNext: 'ユーザー[キャンセル]時
             '呼び出し主が開放（Set）する
         End If
         '####### 排他処理END #########
-        myCap.Atoshimatu()
+        frmTKeika.Atoshimatu()
 
         ' This saves the active presentation, which after CopyPaste is the copy. A cancelled or
         ' partly translated copy is saved as well. An in-place run is not saved here.
@@ -996,7 +996,7 @@ TransError:
             '呼び出し主が開放（Set）する
         End If
         '####### 排他処理END #########
-        myCap.Atoshimatu()
+        frmTKeika.Atoshimatu()
 
         Return (-1)  '-----> 翻訳終了（NG）
     End Function
