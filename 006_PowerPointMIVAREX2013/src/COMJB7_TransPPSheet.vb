@@ -20,27 +20,27 @@ Module COMJB7_TransPPSheet
 		Dim frmTKeika As New COMJB7_TransKeikaDlg
         Dim frmassert As COMJB7_AssertDialog
 
-        Dim i As Integer, j As Integer, k As Integer, k1 As Integer, j1 As Integer
-        Dim i1 As Integer, k2 As Integer, nShapeIdx As Integer
+        Dim i As Integer, j As Integer, k As Integer, FontWork As Integer, ParagraphWork As Integer
+        Dim LineWork As Integer, nCharPos As Integer, CellRow As Integer, CellColumn As Integer, nShapeIdx As Integer
         Dim nParagraphCount As Integer, nLineCount As Integer
         Dim nCharCount As Integer, bAllSpaceFlag As Boolean, bYoukaFlag As Boolean
         Dim nAsc As Integer
         Dim RC As Long
         Dim oSld As PowerPoint.Slide, oShp As PowerPoint.Shape
         Dim oShp_In As PowerPoint.Shape
-		Dim strWord As String
+		Dim strSaveFullName As String
 		
         frmassert = New COMJB7_AssertDialog()
         On Error GoTo ERR_PROC
 
         oPPoint.ActiveWindow.Selection.Unselect()
 		
-		strWord = ""
+		strSaveFullName = ""
 
         ' In copy mode, CopyPaste opens a saved copy that holds only the selected slide, and the
         ' translation happens there. Otherwise the open presentation is changed directly.
         If regDataNew.bCreateSheet = True Then    '訳文シートを作成します
-            If CopyPaste(strWord) = False Then
+            If CopyPaste(strSaveFullName) = False Then
                 Return -1
             End If
         Else                                        '現在のシートで翻訳します
@@ -133,12 +133,12 @@ Module COMJB7_TransPPSheet
                                 ' Every character is checked, with no early exit. A frame whose
                                 ' characters are all codes 0 to 32 (spaces, tabs, breaks) is left
                                 ' untouched. For example, "  " & vbCr & " " is skipped.
-                                For k1 = 1 To oShp_In.TextFrame.TextRange.Length
-                                    If 0 <= Asc(oShp_In.TextFrame.TextRange.Characters(k1, 1).Text) And Asc(oShp_In.TextFrame.TextRange.Characters(k1, 1).Text) <= 32 Then
+                                For nCharPos = 1 To oShp_In.TextFrame.TextRange.Length
+                                    If 0 <= Asc(oShp_In.TextFrame.TextRange.Characters(nCharPos, 1).Text) And Asc(oShp_In.TextFrame.TextRange.Characters(nCharPos, 1).Text) <= 32 Then
                                     Else
                                         bAllSpaceFlag = False
                                     End If
-                                Next k1
+                                Next nCharPos
                                 If bAllSpaceFlag = False Then
                                     nLineCount = oShp_In.TextFrame.TextRange.Lines().Count
                                     nParagraphCount = oShp_In.TextFrame.TextRange.Paragraphs().Count
@@ -147,38 +147,38 @@ Module COMJB7_TransPPSheet
                                     ' back as that one style. Only paragraphs 1 to 200 are
                                     ' recorded, together with their original widths for the shrink
                                     ' step.
-                                    For k1 = 1 To nParagraphCount
-                                        If k1 > 200 Then
+                                    For FontWork = 1 To nParagraphCount
+                                        If FontWork > 200 Then
                                             Exit For
                                         End If
-                                        FT_Array(k1).Emboss = oShp_In.TextFrame.TextRange.Paragraphs(k1).Characters(1).Font.Emboss
-                                        FT_Array(k1).Italic = oShp_In.TextFrame.TextRange.Paragraphs(k1).Characters(1).Font.Italic
-                                        FT_Array(k1).Shadow = oShp_In.TextFrame.TextRange.Paragraphs(k1).Characters(1).Font.Shadow
-                                        FT_Array(k1).Subscript = oShp_In.TextFrame.TextRange.Paragraphs(k1).Characters(1).Font.Subscript
-                                        FT_Array(k1).Superscript = oShp_In.TextFrame.TextRange.Paragraphs(k1).Characters(1).Font.Superscript
-                                        FT_Array(k1).Underline = oShp_In.TextFrame.TextRange.Paragraphs(k1).Characters(1).Font.Underline
-                                        FT_Array(k1).Size = oShp_In.TextFrame.TextRange.Paragraphs(k1).Characters(1).Font.Size
-                                        FT_Array(k1).Color = oShp_In.TextFrame.TextRange.Paragraphs(k1).Characters(1).Font.Color.RGB
-                                        nParagraphLineWidth(k1) = oShp_In.TextFrame.TextRange.Paragraphs(k1).BoundWidth
-                                    Next k1
+                                        FT_Array(FontWork).Emboss = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Emboss
+                                        FT_Array(FontWork).Italic = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Italic
+                                        FT_Array(FontWork).Shadow = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Shadow
+                                        FT_Array(FontWork).Subscript = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Subscript
+                                        FT_Array(FontWork).Superscript = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Superscript
+                                        FT_Array(FontWork).Underline = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Underline
+                                        FT_Array(FontWork).Size = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Size
+                                        FT_Array(FontWork).Color = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Color.RGB
+                                        nParagraphLineWidth(FontWork) = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).BoundWidth
+                                    Next FontWork
                                     ' This looks for a line that ends in character 11, a line
                                     ' break inside a paragraph. If one exists, the text is
                                     ' translated line by line so those breaks survive. Otherwise
                                     ' the whole frame is sent at once.
                                     bYoukaFlag = False
-                                    For j1 = 1 To oShp_In.TextFrame.TextRange.Paragraphs().Count
-                                        For i1 = 1 To oShp_In.TextFrame.TextRange.Paragraphs(j1).Lines().Count 'ラインの数だけ
-                                            nCharCount = oShp_In.TextFrame.TextRange.Paragraphs(j1).Lines(i1).Characters.Count 'キャラクタカウント
-                                            nAsc = Asc(oShp_In.TextFrame.TextRange.Paragraphs(j1).Lines(i1).Characters(nCharCount, 1).Text)
+                                    For ParagraphWork = 1 To oShp_In.TextFrame.TextRange.Paragraphs().Count
+                                        For LineWork = 1 To oShp_In.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines().Count 'ラインの数だけ
+                                            nCharCount = oShp_In.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count 'キャラクタカウント
+                                            nAsc = Asc(oShp_In.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(nCharCount, 1).Text)
                                             If nAsc = 11 Then
                                                 bYoukaFlag = True
                                                 Exit For
                                             End If
-                                        Next i1
+                                        Next LineWork
                                         If bYoukaFlag = True Then
                                             Exit For
                                         End If
-                                    Next j1
+                                    Next ParagraphWork
                                     If bYoukaFlag = True Then
                                         '　段落の数だけ行う'
                                         For j = oShp_In.TextFrame.TextRange.Paragraphs().Count To 1 Step -1
@@ -331,47 +331,47 @@ Module COMJB7_TransPPSheet
                         bAllSpaceFlag = True
                         ' The same all-blank test as for grouped shapes: characters 0 to 32 only
                         ' means the shape is skipped.
-                        For k1 = 1 To oShp.TextFrame.TextRange.Length
-                            If 0 <= Asc(oShp.TextFrame.TextRange.Characters(k1, 1).Text) And Asc(oShp.TextFrame.TextRange.Characters(k1, 1).Text) <= 32 Then
+                        For nCharPos = 1 To oShp.TextFrame.TextRange.Length
+                            If 0 <= Asc(oShp.TextFrame.TextRange.Characters(nCharPos, 1).Text) And Asc(oShp.TextFrame.TextRange.Characters(nCharPos, 1).Text) <= 32 Then
                             Else
                                 bAllSpaceFlag = False
                             End If
-                        Next k1
+                        Next nCharPos
                         If bAllSpaceFlag = False Then
                             nLineCount = oShp.TextFrame.TextRange.Lines().Count
                             nParagraphCount = oShp.TextFrame.TextRange.Paragraphs().Count
                             ' The formatting and widths of the first 200 paragraphs are kept for
                             ' the restore and width checks below.
-                            For k1 = 1 To oShp.TextFrame.TextRange.Paragraphs().Count
-                                If k1 > 200 Then
+                            For FontWork = 1 To oShp.TextFrame.TextRange.Paragraphs().Count
+                                If FontWork > 200 Then
                                     Exit For
                                 End If
-                                FT_Array(k1).Emboss = oShp.TextFrame.TextRange.Paragraphs(k1).Characters(1).Font.Emboss
-                                FT_Array(k1).Italic = oShp.TextFrame.TextRange.Paragraphs(k1).Characters(1).Font.Italic
-                                FT_Array(k1).Shadow = oShp.TextFrame.TextRange.Paragraphs(k1).Characters(1).Font.Shadow
-                                FT_Array(k1).Subscript = oShp.TextFrame.TextRange.Paragraphs(k1).Characters(1).Font.Subscript
-                                FT_Array(k1).Superscript = oShp.TextFrame.TextRange.Paragraphs(k1).Characters(1).Font.Superscript
-                                FT_Array(k1).Underline = oShp.TextFrame.TextRange.Paragraphs(k1).Characters(1).Font.Underline
-                                FT_Array(k1).Size = oShp.TextFrame.TextRange.Paragraphs(k1).Characters(1).Font.Size
-                                FT_Array(k1).Color = oShp.TextFrame.TextRange.Paragraphs(k1).Characters(1).Font.Color.RGB
-                                nParagraphLineWidth(k1) = oShp.TextFrame.TextRange.Paragraphs(k1).BoundWidth
-                            Next k1
+                                FT_Array(FontWork).Emboss = oShp.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Emboss
+                                FT_Array(FontWork).Italic = oShp.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Italic
+                                FT_Array(FontWork).Shadow = oShp.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Shadow
+                                FT_Array(FontWork).Subscript = oShp.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Subscript
+                                FT_Array(FontWork).Superscript = oShp.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Superscript
+                                FT_Array(FontWork).Underline = oShp.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Underline
+                                FT_Array(FontWork).Size = oShp.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Size
+                                FT_Array(FontWork).Color = oShp.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Color.RGB
+                                nParagraphLineWidth(FontWork) = oShp.TextFrame.TextRange.Paragraphs(FontWork).BoundWidth
+                            Next FontWork
                             bYoukaFlag = False
                             ' Character 11 at the end of a line selects line-by-line translation,
                             ' so the break inside the paragraph is kept.
-                            For j1 = 1 To oShp.TextFrame.TextRange.Paragraphs().Count
-                                For i1 = 1 To oShp.TextFrame.TextRange.Paragraphs(j1).Lines().Count 'ラインの数だけ
-                                    nCharCount = oShp.TextFrame.TextRange.Paragraphs(j1).Lines(i1).Characters.Count 'キャラクタカウント
-                                    nAsc = Asc(oShp.TextFrame.TextRange.Paragraphs(j1).Lines(i1).Characters(nCharCount, 1).Text)
+                            For ParagraphWork = 1 To oShp.TextFrame.TextRange.Paragraphs().Count
+                                For LineWork = 1 To oShp.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines().Count 'ラインの数だけ
+                                    nCharCount = oShp.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count 'キャラクタカウント
+                                    nAsc = Asc(oShp.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(nCharCount, 1).Text)
                                     If nAsc = 11 Then
                                         bYoukaFlag = True
                                         Exit For
                                     End If
-                                Next i1
+                                Next LineWork
                                 If bYoukaFlag = True Then
                                     Exit For
                                 End If
-                            Next j1
+                            Next ParagraphWork
                             If bYoukaFlag = True Then
                                 '　段落の数だけ行う'
                                 For j = oShp.TextFrame.TextRange.Paragraphs().Count To 1 Step -1
@@ -474,52 +474,52 @@ Module COMJB7_TransPPSheet
                 ElseIf oShp.HasTable Then
                     ' Cells are visited column by column, and each cell's shape is handled like a
                     ' text shape.
-                    For k = 1 To oShp.Table.Columns.Count
-                        For k1 = 1 To oShp.Table.Rows.Count
-                            oShp_In = oShp.Table.Cell(k1, k).Shape
+                    For CellColumn = 1 To oShp.Table.Columns.Count
+                        For CellRow = 1 To oShp.Table.Rows.Count
+                            oShp_In = oShp.Table.Cell(CellRow, CellColumn).Shape
                             If oShp_In.HasTextFrame Then
                                 If oShp_In.TextFrame.HasText Then
                                     If oShp_In.TextFrame.TextRange.LanguageID <> L_Select_LangID(regDataNew.nCJJC_Sel) Then
                                         bAllSpaceFlag = True
                                         ' A cell made only of characters 0 to 32 is not sent for
                                         ' translation.
-                                        For k2 = 1 To oShp_In.TextFrame.TextRange.Length
-                                            If 0 <= Asc(oShp_In.TextFrame.TextRange.Characters(k2, 1).Text) And Asc(oShp_In.TextFrame.TextRange.Characters(k2, 1).Text) <= 32 Then
+                                        For nCharPos = 1 To oShp_In.TextFrame.TextRange.Length
+                                            If 0 <= Asc(oShp_In.TextFrame.TextRange.Characters(nCharPos, 1).Text) And Asc(oShp_In.TextFrame.TextRange.Characters(nCharPos, 1).Text) <= 32 Then
                                             Else
                                                 bAllSpaceFlag = False
                                             End If
-                                        Next k2
+                                        Next nCharPos
                                         If bAllSpaceFlag = False Then
                                             nLineCount = oShp_In.TextFrame.TextRange.Lines().Count
                                             nParagraphCount = oShp_In.TextFrame.TextRange.Paragraphs().Count
-                                            For k2 = 1 To nParagraphCount
-                                                If k2 > 200 Then
+                                            For FontWork = 1 To nParagraphCount
+                                                If FontWork > 200 Then
                                                     Exit For
                                                 End If
-                                                FT_Array(k2).Emboss = oShp_In.TextFrame.TextRange.Paragraphs(k2).Characters(1).Font.Emboss
-                                                FT_Array(k2).Italic = oShp_In.TextFrame.TextRange.Paragraphs(k2).Characters(1).Font.Italic
-                                                FT_Array(k2).Shadow = oShp_In.TextFrame.TextRange.Paragraphs(k2).Characters(1).Font.Shadow
-                                                FT_Array(k2).Subscript = oShp_In.TextFrame.TextRange.Paragraphs(k2).Characters(1).Font.Subscript
-                                                FT_Array(k2).Superscript = oShp_In.TextFrame.TextRange.Paragraphs(k2).Characters(1).Font.Superscript
-                                                FT_Array(k2).Underline = oShp_In.TextFrame.TextRange.Paragraphs(k2).Characters(1).Font.Underline
-                                                FT_Array(k2).Size = oShp_In.TextFrame.TextRange.Paragraphs(k2).Characters(1).Font.Size
-                                                FT_Array(k2).Color = oShp_In.TextFrame.TextRange.Paragraphs(k2).Characters(1).Font.Color.RGB
-                                                nParagraphLineWidth(k2) = oShp_In.TextFrame.TextRange.Paragraphs(k2).BoundWidth
-                                            Next k2 '　+++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
+                                                FT_Array(FontWork).Emboss = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Emboss
+                                                FT_Array(FontWork).Italic = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Italic
+                                                FT_Array(FontWork).Shadow = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Shadow
+                                                FT_Array(FontWork).Subscript = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Subscript
+                                                FT_Array(FontWork).Superscript = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Superscript
+                                                FT_Array(FontWork).Underline = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Underline
+                                                FT_Array(FontWork).Size = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Size
+                                                FT_Array(FontWork).Color = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).Characters(1).Font.Color.RGB
+                                                nParagraphLineWidth(FontWork) = oShp_In.TextFrame.TextRange.Paragraphs(FontWork).BoundWidth
+                                            Next FontWork '　+++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
                                             bYoukaFlag = False
-                                            For j1 = 1 To oShp_In.TextFrame.TextRange.Paragraphs().Count
-                                                For i1 = 1 To oShp_In.TextFrame.TextRange.Paragraphs(j1).Lines().Count 'ラインの数だけ
-                                                    nCharCount = oShp_In.TextFrame.TextRange.Paragraphs(j1).Lines(i1).Characters.Count 'キャラクタカウント
-                                                    nAsc = Asc(oShp_In.TextFrame.TextRange.Paragraphs(j1).Lines(i1).Characters(nCharCount, 1).Text)
+                                            For ParagraphWork = 1 To oShp_In.TextFrame.TextRange.Paragraphs().Count
+                                                For LineWork = 1 To oShp_In.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines().Count 'ラインの数だけ
+                                                    nCharCount = oShp_In.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count 'キャラクタカウント
+                                                    nAsc = Asc(oShp_In.TextFrame.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(nCharCount, 1).Text)
                                                     If nAsc = 11 Then
                                                         bYoukaFlag = True
                                                         Exit For
                                                     End If
-                                                Next i1
+                                                Next LineWork
                                                 If bYoukaFlag = True Then
                                                     Exit For
                                                 End If
-                                            Next j1
+                                            Next ParagraphWork
                                             ' A line break (character 11) inside the cell selects
                                             ' backwards, line-by-line translation.
                                             If bYoukaFlag = True Then
@@ -566,23 +566,21 @@ Module COMJB7_TransPPSheet
                                             Else
                                                 oShp_In.TextFrame.TextRange.Font.NameFarEast = L_Select_Font(regDataNew.nCJJC_Sel, 1)
                                             End If
-                                            ' Paragraphs past 200 reuse slot 200. k2 is reused
-                                            ' here because k is the column counter of the loop
-                                            ' around this one.
+                                            ' Paragraphs past 200 reuse slot 200.
                                             For j = 1 To nParagraphCount
                                                 If j <= 200 Then
-                                                    k2 = j
+                                                    k = j
                                                 Else
-                                                    k2 = 200
+                                                    k = 200
                                                 End If
-                                                oShp_In.TextFrame.TextRange.Paragraphs(j).Font.Emboss = FT_Array(k2).Emboss
-                                                oShp_In.TextFrame.TextRange.Paragraphs(j).Font.Italic = FT_Array(k2).Italic
-                                                oShp_In.TextFrame.TextRange.Paragraphs(j).Font.Shadow = FT_Array(k2).Shadow
-                                                oShp_In.TextFrame.TextRange.Paragraphs(j).Font.Subscript = FT_Array(k2).Subscript
-                                                oShp_In.TextFrame.TextRange.Paragraphs(j).Font.Superscript = FT_Array(k2).Superscript
-                                                oShp_In.TextFrame.TextRange.Paragraphs(j).Font.Underline = FT_Array(k2).Underline
-                                                oShp_In.TextFrame.TextRange.Paragraphs(j).Font.Size = FT_Array(k2).Size
-                                                oShp_In.TextFrame.TextRange.Paragraphs(j).Font.Color.RGB = FT_Array(k2).Color
+                                                oShp_In.TextFrame.TextRange.Paragraphs(j).Font.Emboss = FT_Array(k).Emboss
+                                                oShp_In.TextFrame.TextRange.Paragraphs(j).Font.Italic = FT_Array(k).Italic
+                                                oShp_In.TextFrame.TextRange.Paragraphs(j).Font.Shadow = FT_Array(k).Shadow
+                                                oShp_In.TextFrame.TextRange.Paragraphs(j).Font.Subscript = FT_Array(k).Subscript
+                                                oShp_In.TextFrame.TextRange.Paragraphs(j).Font.Superscript = FT_Array(k).Superscript
+                                                oShp_In.TextFrame.TextRange.Paragraphs(j).Font.Underline = FT_Array(k).Underline
+                                                oShp_In.TextFrame.TextRange.Paragraphs(j).Font.Size = FT_Array(k).Size
+                                                oShp_In.TextFrame.TextRange.Paragraphs(j).Font.Color.RGB = FT_Array(k).Color
                                             Next j
                                             ' The cell text shrinks by 1 pt per pass while it has
                                             ' more lines than before, down to 10 pt and for at
@@ -626,8 +624,8 @@ Module COMJB7_TransPPSheet
                                 End If
                             End If
                             oShp_In = Nothing
-                        Next k1
-                    Next k
+                        Next CellRow
+                    Next CellColumn
                     '   +++++++++++++++++++++++++++++++++++++++
                 End If '　ワードアートか否か　その他'
                 oShp = Nothing
@@ -646,19 +644,19 @@ Module COMJB7_TransPPSheet
                 nLineCount = .TextRange.Lines().Count
                 nParagraphCount = .TextRange.Paragraphs().Count
                 bYoukaFlag = False
-                For j1 = 1 To .TextRange.Paragraphs().Count
-                    For i1 = 1 To .TextRange.Paragraphs(j1).Lines().Count 'ラインの数だけ
-                        nCharCount = .TextRange.Paragraphs(j1).Lines(i1).Characters.Count 'キャラクタカウント
-                        nAsc = Asc(.TextRange.Paragraphs(j1).Lines(i1).Characters(nCharCount, 1).Text)
+                For ParagraphWork = 1 To .TextRange.Paragraphs().Count
+                    For LineWork = 1 To .TextRange.Paragraphs(ParagraphWork).Lines().Count 'ラインの数だけ
+                        nCharCount = .TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters.Count 'キャラクタカウント
+                        nAsc = Asc(.TextRange.Paragraphs(ParagraphWork).Lines(LineWork).Characters(nCharCount, 1).Text)
                         If nAsc = 11 Then
                             bYoukaFlag = True
                             Exit For
                         End If
-                    Next i1
+                    Next LineWork
                     If bYoukaFlag = True Then
                         Exit For
                     End If
-                Next j1
+                Next ParagraphWork
                 ' A line break inside a paragraph selects backwards, line-by-line translation, as
                 ' for shapes.
                 If bYoukaFlag = True Then
