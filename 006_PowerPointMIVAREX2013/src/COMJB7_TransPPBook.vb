@@ -21,23 +21,23 @@ Partial Module COMJB7_TransPPBook
     ''' including when translation stops early.
     ''' </summary>
     Public Function TransBook() As Long
-        Dim iAssert As Integer, bDocPropFlag As Boolean, bNewDocFlag As Boolean, bSelTransFlag As Boolean
+        Dim iAssert As Integer, bRet As Boolean, bNewDocFlag As Boolean, bSelTransFlag As Boolean
         Dim dlgTransKeika As New COMJB7_TransKeikaDlg
         Dim strFullName As String, dlgAssertDlg As New COMJB7_AssertDialog()
-        Dim ixDlg As Integer, iProgress As Integer, iWndResult As Long, iSlideNo As Integer
+        Dim iSlideIdx As Integer, iShapeIdx As Integer, iWndResult As Long, iSlideNo As Integer
         Dim retStatus As Long, resultstat As Long, Cnt As Integer, iTextLines As Integer
         Dim bZenkakuSpaceFlag As Boolean, iBackUpSize As Integer, iWidth As Integer
         Dim i As Integer, j As Integer, iTextParagraphs As Integer, iQ_ShiftNo As Integer
         Dim lowC As Integer, iPosition As Integer, k As Integer, iQ_ParagraphsNo As Integer
         Dim iQ_LinesNo As Integer, iQ_CharactersCnt As Integer, iQ_AscValue As Integer
         Dim txtShape As PowerPoint.Shape, lpOutput As Long
-        Dim strProFileName As String
+        Dim sBuf As String
 
         ' Errors before the translation loop return -1 through Trans_Exit_Err.
         On Error GoTo Trans_Exit_Err
         oPPoint.ActiveWindow.Selection.Unselect()
 
-        strProFileName = ""
+        sBuf = ""
         If bBatch = False Then
             strFullName = ""
             If regDataNew.bCreateBook = True Then
@@ -83,19 +83,19 @@ Partial Module COMJB7_TransPPBook
         ' First pass ungroups top-level groups before anything is translated. Ungroup works one
         ' level deep, so shapes may still be groups in the next loop, which handles their members
         ' one level deep.
-        For ixDlg = 1 To oPPoint.ActivePresentation.Slides.Count
-            With oPPoint.ActivePresentation.Slides(ixDlg)
-                For iProgress = 1 To .Shapes.Count
-                    With .Shapes(iProgress)
+        For iSlideIdx = 1 To oPPoint.ActivePresentation.Slides.Count
+            With oPPoint.ActivePresentation.Slides(iSlideIdx)
+                For iShapeIdx = 1 To .Shapes.Count
+                    With .Shapes(iShapeIdx)
                         If .Type = MsoShapeType.msoGroup Then
                             .Ungroup()
                         End If
                     End With
-                Next iProgress
+                Next iShapeIdx
             End With
-        Next ixDlg
+        Next iSlideIdx
 
-        For ixDlg = 1 To oPPoint.ActivePresentation.Slides.Count
+        For iSlideIdx = 1 To oPPoint.ActivePresentation.Slides.Count
             If bBatch = False Then
                 System.Windows.Forms.Application.DoEvents()
                 If dlgTransKeika.bSelTransFlag = True Then        'V1.04
@@ -104,19 +104,19 @@ Partial Module COMJB7_TransPPBook
             Else
                 ' In batch mode another process can stop the run by writing "STOP" to the
                 ' FileTransGoSetting registry value. It is read once per slide.
-                bDocPropFlag = JL4RegReadString("FileTransGoSetting", strProFileName, &H80000001, "Software\Quatevel\jBeijing7")
-                If strProFileName = "STOP" Then
+                bRet = JL4RegReadString("FileTransGoSetting", sBuf, HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7")
+                If sBuf = "STOP" Then
                     Exit For
                 End If
-                iWndResult = PostMessage(p_hWnd, 1054, 2, ixDlg)
+                iWndResult = PostMessage(p_hWnd, 1054, 2, iSlideIdx)
             End If
-            With oPPoint.ActivePresentation.Slides(ixDlg)
-                For iProgress = 1 To .Shapes.Count
+            With oPPoint.ActivePresentation.Slides(iSlideIdx)
+                For iShapeIdx = 1 To .Shapes.Count
                     ' Embedded and linked OLE objects are never translated.
-                    If (.Shapes(iProgress).Type = MsoShapeType.msoEmbeddedOLEObject) Or (.Shapes(iProgress).Type = MsoShapeType.msoLinkedOLEObject) Then
+                    If (.Shapes(iShapeIdx).Type = MsoShapeType.msoEmbeddedOLEObject) Or (.Shapes(iShapeIdx).Type = MsoShapeType.msoLinkedOLEObject) Then
                         GoTo Trans_Main_Loop_Continue
                     Else
-                        With .Shapes(iProgress)
+                        With .Shapes(iShapeIdx)
                             If .Type = MsoShapeType.msoGroup Then
                                 ' Members of a remaining group are handled one level deep; a
                                 ' nested group member is not opened here.
@@ -341,7 +341,7 @@ Grouped_Items_Continue:
                                 GoTo Trans_Main_Loop_Continue
                             End If
                             If (.Type = MsoShapeType.msoSmartArt) Then
-                                If TransAutoShape_SmartArt(oPPoint.ActivePresentation.Slides(ixDlg).Shapes(iProgress)) Then      'V1.03
+                                If TransAutoShape_SmartArt(oPPoint.ActivePresentation.Slides(iSlideIdx).Shapes(iShapeIdx)) Then      'V1.03
                                     GoTo Trans_Main_Loop_Continue
                                 Else
                                     GoTo Trans_Exit
@@ -350,7 +350,7 @@ Grouped_Items_Continue:
                             ' Charts are handled only at top level; a chart inside a group is not
                             ' passed to TransAutoShape_Chart.
                             If (.Type = MsoShapeType.msoChart) Then
-                                If TransAutoShape_Chart(oPPoint.ActivePresentation.Slides(ixDlg).Shapes(iProgress)) Then      'V1.03
+                                If TransAutoShape_Chart(oPPoint.ActivePresentation.Slides(iSlideIdx).Shapes(iShapeIdx)) Then      'V1.03
                                     GoTo Trans_Main_Loop_Continue
                                 Else
                                     GoTo Trans_Exit
@@ -624,7 +624,7 @@ Grouped_Items_Continue:
                         End With
                     End If
 Trans_Main_Loop_Continue:
-                Next iProgress
+                Next iShapeIdx
                 'Notesfields
                 On Error GoTo Trans_Main_Loop_Afterしました
                 ' Notes text only gets the target language and font. No formatting is saved or
@@ -690,7 +690,7 @@ Trans_Main_Loop_Afterしました:
                 On Error GoTo -1
                 On Error GoTo Trans_Main_Loop_Break
             End With
-        Next ixDlg
+        Next iSlideIdx
 
 Trans_Main_Loop_Break:
         ' Reached when the loop ends, when it is cancelled, on a text engine failure, or on a
