@@ -17,14 +17,14 @@ Public Class AddInUtilities
         Dim sToFile As String = ""   ' 変換先ファイル名
 
         '　変換方向取得
-        lRes = COMJB7_Lib.JL4RegReadString("TransDir", sTemp, -2147483647, "Software\Quatevel\jBeijing7\WORD")
+        lRes = COMJB7_Lib.JL4RegReadString("TransDir", sTemp, COMJB7_Lib.HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7\WORD")
         ' 変換元ファイル取得
-        lRes = COMJB7_Lib.JL4RegReadString("TransSrc", sFromFile, -2147483647, "Software\Quatevel\jBeijing7\WORD")
+        lRes = COMJB7_Lib.JL4RegReadString("TransSrc", sFromFile, COMJB7_Lib.HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7\WORD")
         ' 変換先ファイル取得
-        lRes = COMJB7_Lib.JL4RegReadString("TransDst", sToFile, -2147483647, "Software\Quatevel\jBeijing7\WORD")
+        lRes = COMJB7_Lib.JL4RegReadString("TransDst", sToFile, COMJB7_Lib.HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7\WORD")
 
         ' JBeiJing7のHWNDの取得
-        lRes = COMJB7_Lib.JL4RegReadLong("TransPHWND", COMJB7_AllTrans.p_hWnd, -2147483647L, "Software\Quatevel\jBeijing7\WORD")
+        lRes = COMJB7_Lib.JL4RegReadLong("TransPHWND", COMJB7_AllTrans.p_hWnd, COMJB7_Lib.HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7\WORD")
 
         ' Set only for the span of this run and cleared at the end; an exception before then
         ' leaves it True and TransRes unwritten.
@@ -65,7 +65,7 @@ Public Class AddInUtilities
         COMJB7_Lib.oWord.ActiveDocument.Save()
 
         ' 結果の返し
-        lRes = COMJB7_Lib.JL4RegWriteString("TransRes", "OK", -2147483647L, "Software\Quatevel\jBeijing7\WORD")
+        lRes = COMJB7_Lib.JL4RegWriteString("TransRes", "OK", COMJB7_Lib.HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7\WORD")
 
         COMJB7_AllTrans.bBatch = False
     End Sub

@@ -378,9 +378,8 @@ L0:
         ' L_Select_Num would be used.
         TransMethodBtn.Label = L_Select_Str(nCJ_JCSel)
 
-        ' &H80000001 is the HKEY_CURRENT_USER root handle. This write happens only when every step
-        ' above completed without error.
-        Call JL4RegWriteString("TransPreParations", "GO", &H80000001, "Software\Quatevel\jBeijing7\WORD")
+        ' This write happens only when every step above completed without error.
+        Call JL4RegWriteString("TransPreParations", "GO", HKEY_CURRENT_USER, "Software\Quatevel\jBeijing7\WORD")
 
 L0:
     End Sub
