@@ -160,7 +160,7 @@ namespace ExcelJSVR2007 {
                 }
                 strData = strReadData;
 
-            } catch (Exception ex) {
+            } catch (Exception) {
                 bResult = false;
             }
             return bResult;
@@ -207,7 +207,7 @@ namespace ExcelJSVR2007 {
                         return false;
                     }
                 }
-            } catch (Exception ex) {
+            } catch (Exception) {
                 return false;
             }
         }
@@ -243,7 +243,7 @@ namespace ExcelJSVR2007 {
                     }
                 }
                 lData = lReadData;
-            } catch (Exception ex) {
+            } catch (Exception) {
                 bResult = false;
             }
             return bResult;
@@ -285,7 +285,7 @@ namespace ExcelJSVR2007 {
                 bResult = JL4RegWriteString("KSFONT", regDataNew.szKoreanFont, HKEY_CURRENT_USER, REGENTRY_EXCEL);
                 return true;
 
-            } catch (Exception ex) {
+            } catch (Exception) {
                 return false;
             }
         }
