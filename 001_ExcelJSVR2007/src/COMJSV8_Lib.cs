@@ -486,8 +486,7 @@ namespace ExcelJSVR2007 {
                 }
                 else if (TxtObj.Type == MsoShapeType.msoTextBox | TxtObj.Type == MsoShapeType.msoAutoShape | TxtObj.Type == MsoShapeType.msoCallout)
                 {
-                    bool rslt = TransAutoShape_Sub(TxtObj);
-                    if (!rslt)
+                    if (!TransAutoShape_Sub(TxtObj))
                         return false;
                 }
             }
@@ -608,10 +607,8 @@ namespace ExcelJSVR2007 {
         {
             // グループシェイプ内をひとつづつ処理
 
-            Excel.Shape shpObj;
-            foreach (Excel.Shape shpObj_loopVariable in shapeObj.GroupItems)
+            foreach (Excel.Shape shpObj in shapeObj.GroupItems)
             {
-                shpObj = shpObj_loopVariable;
                 if (shpObj.Type == MsoShapeType.msoGroup)
                 {
                     // グループ化の翻訳
@@ -627,8 +624,7 @@ namespace ExcelJSVR2007 {
                 else if (shpObj.Type == MsoShapeType.msoTextBox | shpObj.Type == MsoShapeType.msoAutoShape | shpObj.Type == MsoShapeType.msoCallout)
                 {
                     // オートシェイプ
-                    bool rslt = TransAutoShape_Sub(shpObj);
-                    if (!rslt)
+                    if (!TransAutoShape_Sub(shpObj))
                         return false;
                 }
             }
