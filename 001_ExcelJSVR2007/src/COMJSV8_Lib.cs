@@ -470,7 +470,7 @@ namespace ExcelJSVR2007 {
             long L_k = 0L;
 
             // チャートオブジェクト内のシェイプを翻訳
-            foreach (Excel.Shape TxtObj in ((Excel._Chart)shapeObj.Chart).Shapes)
+            foreach (Excel.Shape TxtObj in shapeObj.Chart.Shapes)
             {
                 if (TxtObj.Type == MsoShapeType.msoGroup)
                 {
@@ -491,11 +491,11 @@ namespace ExcelJSVR2007 {
                 }
             }
 
-            if (((Excel._Chart)shapeObj.Chart).HasTitle)
+            if (shapeObj.Chart.HasTitle)
             {
                 string strTemp = "";
                 long L_i = 1L;
-                long lMax = ((Excel._Chart)shapeObj.Chart).ChartTitle.get_Characters(Type.Missing, Type.Missing).Count;
+                long lMax = shapeObj.Chart.ChartTitle.get_Characters(Type.Missing, Type.Missing).Count;
                 if (lMax > 0L)
                 {
                     while (L_i <= lMax)
@@ -506,7 +506,7 @@ namespace ExcelJSVR2007 {
                         {
                             // bNew records whether this line ended at a line feed or at the end of
                             // the title. The two cases size the span differently below.
-                            if (((Excel._Chart)shapeObj.Chart).ChartTitle.get_Characters(L_j, 1).Text == Constants.vbLf)
+                            if (shapeObj.Chart.ChartTitle.get_Characters(L_j, 1).Text == Constants.vbLf)
                             {
                                 bNew = true;
                                 break;
@@ -522,7 +522,7 @@ namespace ExcelJSVR2007 {
                             // longer.
                             if (!bNew)
                                 L_BSize = L_BSize + 1L;
-                            strStr = ((Excel._Chart)shapeObj.Chart).ChartTitle.get_Characters(L_i, L_BSize).Text;
+                            strStr = shapeObj.Chart.ChartTitle.get_Characters(L_i, L_BSize).Text;
                             Clipboard.Clear();
                             Clipboard.SetText(strStr);
                             // This is the same engine call and abort rule as for shapes. A
@@ -585,14 +585,14 @@ namespace ExcelJSVR2007 {
                     // new text takes it.
                     if (Strings.Right(L_Select[regDataNew.nCJJC_Sel], 1) != "3")
                     {
-                        ((Excel._Chart)shapeObj.Chart).ChartTitle.Format.TextFrame2.TextRange.get_Characters(-1, -1).Font.NameFarEast = L_Select_Font[regDataNew.nCJJC_Sel, 1];
+                        shapeObj.Chart.ChartTitle.Format.TextFrame2.TextRange.get_Characters(-1, -1).Font.NameFarEast = L_Select_Font[regDataNew.nCJJC_Sel, 1];
                     }
                     else
                     {
-                        ((Excel._Chart)shapeObj.Chart).ChartTitle.Format.TextFrame2.TextRange.get_Characters(-1, -1).Font.Name = L_Select_Font[regDataNew.nCJJC_Sel, 1];
+                        shapeObj.Chart.ChartTitle.Format.TextFrame2.TextRange.get_Characters(-1, -1).Font.Name = L_Select_Font[regDataNew.nCJJC_Sel, 1];
                     }
 
-                    ((Excel._Chart)shapeObj.Chart).ChartTitle.get_Characters(Type.Missing, Type.Missing).Text = strTemp;
+                    shapeObj.Chart.ChartTitle.get_Characters(Type.Missing, Type.Missing).Text = strTemp;
                 }
             }
 
