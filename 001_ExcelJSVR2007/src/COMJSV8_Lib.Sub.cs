@@ -52,8 +52,8 @@ namespace ExcelJSVR2007 {
                         {
                             // L_j is the reply's own index: L_i still marks where the next line
                             // starts.
-                            int loopTo = Strings.Len(strStr2);
-                            for (L_j = 1L; L_j <= loopTo; L_j++)
+                            int replyLen = Strings.Len(strStr2);
+                            for (L_j = 1L; L_j <= replyLen; L_j++)
                             {
                                 if (Strings.Asc(Strings.Mid(strStr2, (int)L_j, 1)) == 0)
                                 {

@@ -346,8 +346,8 @@ namespace ExcelJSVR2007 {
         public static bool TransAutoShape_SmartArt(Excel.Shape shapeObj)
         {
             long L_j = 0L;
-            int loopTo = shapeObj.GroupItems.Count;
-            for (int L_Idx = 1; L_Idx <= loopTo; L_Idx++)
+            int itemCount = shapeObj.GroupItems.Count;
+            for (int L_Idx = 1; L_Idx <= itemCount; L_Idx++)
             {
                 // Only items that report text are touched. Items with no text keep their content
                 // and are never sent to the engine.
@@ -399,8 +399,8 @@ namespace ExcelJSVR2007 {
                                 {
                                     // This scans for the first NUL in the engine's reply. If there
                                     // is none, the loop ends with L_j at length + 1.
-                                    int loopTo2 = Strings.Len(strStr2);
-                                    for (L_j = 1L; L_j <= loopTo2; L_j++)
+                                    int replyLen = Strings.Len(strStr2);
+                                    for (L_j = 1L; L_j <= replyLen; L_j++)
                                     {
                                         if (Strings.Asc(Strings.Mid(strStr2, (int)L_j, 1)) == 0)
                                         {
@@ -538,8 +538,8 @@ namespace ExcelJSVR2007 {
                             Clipboard.Clear();
                             if (Strings.Len(strStr2) > 0)
                             {
-                                var loopTo1 = Strings.Len(strStr2);
-                                for (L_k = 1L; L_k <= loopTo1; L_k++)
+                                var replyLen = Strings.Len(strStr2);
+                                for (L_k = 1L; L_k <= replyLen; L_k++)
                                 {
                                     if (Strings.Asc(Strings.Mid(strStr2, (int)L_k, 1)) == 0)
                                     {
