@@ -37,25 +37,25 @@ namespace ExcelJSVR2007 {
                         long L_BSize = L_i - lPos;
                         if (!bNew)
                             L_BSize = L_BSize + 1L;
-                        string strStr = shapeObj.TextFrame.Characters(lPos, L_BSize).Text;
+                        string strSrc = shapeObj.TextFrame.Characters(lPos, L_BSize).Text;
                         Clipboard.Clear();
-                        Clipboard.SetText(strStr);
+                        Clipboard.SetText(strSrc);
                         long L_Rc = JSWordClipTransClip(ref L_Select[regDataNew.nCJJC_Sel], 1, 2);
                         if (L_Rc < 0L)
                         {
                             return false;
                         }
 
-                        string strStr2 = Clipboard.GetText();
+                        string strDst = Clipboard.GetText();
                         Clipboard.Clear();
-                        if (Strings.Len(strStr2) > 0)
+                        if (Strings.Len(strDst) > 0)
                         {
                             // L_j is the reply's own index: L_i still marks where the next line
                             // starts.
-                            int replyLen = Strings.Len(strStr2);
+                            int replyLen = Strings.Len(strDst);
                             for (L_j = 1L; L_j <= replyLen; L_j++)
                             {
-                                if (Strings.Asc(Strings.Mid(strStr2, (int)L_j, 1)) == 0)
+                                if (Strings.Asc(Strings.Mid(strDst, (int)L_j, 1)) == 0)
                                 {
                                     break;
                                 }
@@ -66,18 +66,18 @@ namespace ExcelJSVR2007 {
                                 L_j -= 1L;
                             }
 
-                            if (Strings.Asc(Strings.Mid(strStr2, (int)L_j, 1)) == 10)
+                            if (Strings.Asc(Strings.Mid(strDst, (int)L_j, 1)) == 10)
                             {
                                 L_j -= 1L;
                             }
 
-                            if (Strings.Asc(Strings.Mid(strStr2, (int)L_j, 1)) == 13)
+                            if (Strings.Asc(Strings.Mid(strDst, (int)L_j, 1)) == 13)
                             {
                                 L_j -= 1L;
                             }
                         }
 
-                        strTemp = strTemp + Strings.Left(strStr2, (int)L_j);
+                        strTemp = strTemp + Strings.Left(strDst, (int)L_j);
                         if (L_BSize + lPos < lMax)
                             strTemp = strTemp + Constants.vbLf;
                     }

@@ -377,12 +377,12 @@ namespace ExcelJSVR2007 {
                                 // L_BSize excludes the line feed itself. For "ab\ncd" (lMax 5),
                                 // the first pass gives lPos 1, L_i 3, L_BSize 2 and sends "ab".
                                 long L_BSize = L_i - lPos;
-                                string strStr = shapeObj.GroupItems.Item(L_Idx).TextFrame2.TextRange.get_Characters((int)lPos, (int)L_BSize).Text;
+                                string strSrc = shapeObj.GroupItems.Item(L_Idx).TextFrame2.TextRange.get_Characters((int)lPos, (int)L_BSize).Text;
                                 // The clipboard carries text both ways. The engine reads the
                                 // source line from it and leaves the translation on it, so
                                 // whatever the user had copied is replaced.
                                 Clipboard.Clear();
-                                Clipboard.SetText(strStr);
+                                Clipboard.SetText(strSrc);
                                 // The argument is the engine code for the language pair chosen by
                                 // nCJJC_Sel, which must lie within 0..10 to index L_Select. A
                                 // negative result stops the whole shape. Group items already
@@ -393,16 +393,16 @@ namespace ExcelJSVR2007 {
                                     return false;
                                 }
 
-                                string strStr2 = Clipboard.GetText();
+                                string strDst = Clipboard.GetText();
                                 Clipboard.Clear();
-                                if (Strings.Len(strStr2) > 0)
+                                if (Strings.Len(strDst) > 0)
                                 {
                                     // This scans for the first NUL in the engine's reply. If there
                                     // is none, the loop ends with L_j at length + 1.
-                                    int replyLen = Strings.Len(strStr2);
+                                    int replyLen = Strings.Len(strDst);
                                     for (L_j = 1L; L_j <= replyLen; L_j++)
                                     {
-                                        if (Strings.Asc(Strings.Mid(strStr2, (int)L_j, 1)) == 0)
+                                        if (Strings.Asc(Strings.Mid(strDst, (int)L_j, 1)) == 0)
                                         {
                                             break;
                                         }
@@ -417,12 +417,12 @@ namespace ExcelJSVR2007 {
 
                                     // A trailing LF and then a CR are dropped. For "abc\r\n"
                                     // (length 5), L_j goes 6 to 5 to 4 to 3, and Left keeps "abc".
-                                    if (Strings.Asc(Strings.Mid(strStr2, (int)L_j, 1)) == 10)
+                                    if (Strings.Asc(Strings.Mid(strDst, (int)L_j, 1)) == 10)
                                     {
                                         L_j -= 1L;
                                     }
 
-                                    if (Strings.Asc(Strings.Mid(strStr2, (int)L_j, 1)) == 13)
+                                    if (Strings.Asc(Strings.Mid(strDst, (int)L_j, 1)) == 13)
                                     {
                                         L_j -= 1L;
                                     }
@@ -431,7 +431,7 @@ namespace ExcelJSVR2007 {
                                 // An empty reply leaves L_j at its value from the previous line.
                                 // For the first line of a shape, that value is 0 and nothing is
                                 // added.
-                                strTemp = strTemp + Strings.Left(strStr2, (int)L_j);
+                                strTemp = strTemp + Strings.Left(strDst, (int)L_j);
                                 // A separator is added only when more characters follow this line.
                                 // That way a trailing line feed is not doubled.
                                 if (L_BSize + lPos < lMax)
@@ -513,8 +513,8 @@ namespace ExcelJSVR2007 {
                             }
                         }
 
-                        string strStr;
-                        string strStr2;
+                        string strSrc;
+                        string strDst;
                         if (L_j > L_i)
                         {
                             long L_BSize = L_j - L_i;
@@ -522,9 +522,9 @@ namespace ExcelJSVR2007 {
                             // longer.
                             if (!bNew)
                                 L_BSize = L_BSize + 1L;
-                            strStr = shapeObj.Chart.ChartTitle.get_Characters(L_i, L_BSize).Text;
+                            strSrc = shapeObj.Chart.ChartTitle.get_Characters(L_i, L_BSize).Text;
                             Clipboard.Clear();
-                            Clipboard.SetText(strStr);
+                            Clipboard.SetText(strSrc);
                             // This is the same engine call and abort rule as for shapes. A
                             // negative code returns false after the title's shapes have already
                             // been translated.
@@ -534,14 +534,14 @@ namespace ExcelJSVR2007 {
                                 return false;
                             }
 
-                            strStr2 = Clipboard.GetText();
+                            strDst = Clipboard.GetText();
                             Clipboard.Clear();
-                            if (Strings.Len(strStr2) > 0)
+                            if (Strings.Len(strDst) > 0)
                             {
-                                var replyLen = Strings.Len(strStr2);
+                                var replyLen = Strings.Len(strDst);
                                 for (L_k = 1L; L_k <= replyLen; L_k++)
                                 {
-                                    if (Strings.Asc(Strings.Mid(strStr2, (int)L_k, 1)) == 0)
+                                    if (Strings.Asc(Strings.Mid(strDst, (int)L_k, 1)) == 0)
                                     {
                                         break;
                                     }
@@ -554,19 +554,19 @@ namespace ExcelJSVR2007 {
                                     L_k = L_k - 1L;
                                 }
 
-                                if (Strings.Asc(Strings.Mid(strStr2, (int)L_k, 1)) == 10)
+                                if (Strings.Asc(Strings.Mid(strDst, (int)L_k, 1)) == 10)
                                 {
                                     L_k = L_k - 1L;
                                 }
 
-                                if (Strings.Asc(Strings.Mid(strStr2, (int)L_k, 1)) == 13)
+                                if (Strings.Asc(Strings.Mid(strDst, (int)L_k, 1)) == 13)
                                 {
                                     L_k = L_k - 1L;
                                 }
                             }
 
-                            strStr2 = Strings.Left(strStr2, (int)L_k);
-                            strTemp = strTemp + strStr2;
+                            strDst = Strings.Left(strDst, (int)L_k);
+                            strTemp = strTemp + strDst;
                             // A line feed is appended only while characters remain past this line,
                             // so the title gets no trailing break.
                             if (L_BSize + L_i < lMax)
