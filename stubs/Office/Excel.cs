@@ -686,14 +686,7 @@ namespace Microsoft.Office.Interop.Excel
         public string FontName { get => store.FontName; set => store.FontName = value; }
     }
 
-    public interface _Chart
-    {
-        Shapes Shapes { get; }
-        bool HasTitle { get; set; }
-        ChartTitle ChartTitle { get; }
-    }
-
-    public class Chart : _Chart
+    public class Chart
     {
         public Shapes Shapes { get; } = new Shapes();
         public bool HasTitle { get; set; }
